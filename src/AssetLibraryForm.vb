@@ -78,7 +78,6 @@ Public Class AssetLibraryForm
     Private Sub ImportFolder_Click(sender As Object, e As EventArgs)
         Using chooser As New FolderBrowserDialog()
             chooser.Description = "Import supported images from this folder into the Dravoto Asset Library"
-            chooser.UseDescriptionForTitle = True
             If chooser.ShowDialog(Me) <> DialogResult.OK Then Return
             Try
                 Dim imported = _service.ImportFolder(chooser.SelectedPath)

@@ -83,8 +83,7 @@ Public Class BatchProcessorForm
 
     Private Sub BrowseClicked(sender As Object, e As EventArgs)
         Using dialog As New FolderBrowserDialog() With {
-            .Description = "Choose the batch export folder",
-            .UseDescriptionForTitle = True
+            .Description = "Choose the batch export folder"
         }
 
             If dialog.ShowDialog(Me) <> DialogResult.OK Then Return

@@ -292,7 +292,7 @@ Partial Public NotInheritable Class CanvasControl
                 For Each g In _document.Guides
                     ' Null guides and guides outside the canvas are skipped.
                     If g Is Nothing Then Continue For
-                    If g.Orientation = GuideOrientation.Vertical Then
+                    If g.Orientation = CanvasGuideOrientation.Vertical Then
                         If g.Position >= 0 AndAlso g.Position <= _document.CanvasSize.Width Then
                             Dim x = imageRect.Left + g.Position * _zoom
                             graphics.DrawLine(guidePen, x, imageRect.Top, x, imageRect.Bottom)

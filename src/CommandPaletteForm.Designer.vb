@@ -39,7 +39,6 @@ Partial Class CommandPaletteForm
 
         txtSearch.Dock = System.Windows.Forms.DockStyle.Top
         txtSearch.Font = New System.Drawing.Font("Segoe UI", 11.0F)
-        txtSearch.PlaceholderText = "Type a command, tool, effect, export action, or workspace..."
         txtSearch.Margin = New System.Windows.Forms.Padding(0, 0, 0, 10)
         layout.Controls.Add(txtSearch, 0, 0)
 

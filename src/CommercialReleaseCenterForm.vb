@@ -98,7 +98,6 @@ Partial Public Class CommercialReleaseCenterForm
 
         Using dialog As New FolderBrowserDialog()
             dialog.Description = "Choose the parent folder for the commercial package."
-            dialog.UseDescriptionForTitle = True
             dialog.ShowNewFolderButton = True
             If dialog.ShowDialog(Me) <> DialogResult.OK Then Return
 

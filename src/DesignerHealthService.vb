@@ -50,8 +50,8 @@ Public NotInheritable Class DesignerHealthService
     Public Shared Function FormatReport(issues As IEnumerable(Of DesignerHealthIssue)) As String
         ' A Nothing sequence is treated as empty and produces the PASS report.
         Dim list As List(Of DesignerHealthIssue) = If(issues, Enumerable.Empty(Of DesignerHealthIssue)()).ToList()
-        Dim errorCount As Integer = list.Count(Function(issue) issue.Severity = DesignerHealthSeverity.ErrorIssue)
-        Dim warningCount As Integer = list.Count(Function(issue) issue.Severity = DesignerHealthSeverity.Warning)
+        Dim errorCount As Integer = Enumerable.Count(list, Function(issue) issue.Severity = DesignerHealthSeverity.ErrorIssue)
+        Dim warningCount As Integer = Enumerable.Count(list, Function(issue) issue.Severity = DesignerHealthSeverity.Warning)
 
         Dim report As New StringBuilder()
         report.AppendLine("DRAVOTO DESIGNER MASTER PREFLIGHT")

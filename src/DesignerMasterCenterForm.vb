@@ -60,8 +60,8 @@ Public Class DesignerMasterCenterForm
             lstIssues.EndUpdate()
         End Try
 
-        Dim errorCount = issues.Count(Function(issue) issue.Severity = DesignerHealthSeverity.ErrorIssue)
-        Dim warningCount = issues.Count(Function(issue) issue.Severity = DesignerHealthSeverity.Warning)
+        Dim errorCount = Enumerable.Count(issues, Function(issue) issue.Severity = DesignerHealthSeverity.ErrorIssue)
+        Dim warningCount = Enumerable.Count(issues, Function(issue) issue.Severity = DesignerHealthSeverity.Warning)
         ' Any error gives ACTION REQUIRED and warnings alone give PASS WITH WARNINGS, so 0 errors
         ' and 3 warnings reads PASS WITH WARNINGS.
         Dim healthLabel = If(errorCount = 0 AndAlso warningCount = 0, "PASS", If(errorCount = 0, "PASS WITH WARNINGS", "ACTION REQUIRED"))

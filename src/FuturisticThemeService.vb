@@ -261,7 +261,7 @@ Public NotInheritable Class FuturisticThemeService
     ''' The signature matches Form.DpiChanged. Controls are re-normalized before the bounds are
     ''' clamped, so the size floors are current when the clamp runs.
     ''' </summary>
-    Private Shared Sub ResponsiveFormDpiChanged(sender As Object, e As DpiChangedEventArgs)
+    Private Shared Sub ResponsiveFormDpiChanged(sender As Object, e As EventArgs)
         Dim targetForm = TryCast(sender, Form)
         If targetForm IsNot Nothing Then
             NormalizeResponsiveControls(targetForm.Controls)

@@ -96,7 +96,6 @@ Partial Public Class GuideManagerForm
         nudPosition.Minimum = 0D
         nudPosition.Maximum = 32768D
         nudPosition.Dock = DockStyle.Fill
-        txtGuideName.PlaceholderText = "Guide name (optional)"
         txtGuideName.Dock = DockStyle.Fill
         btnAddGuide.Text = "Add"
         btnAddGuide.Role = FuturisticButtonRole.Primary

@@ -87,7 +87,6 @@ Partial Class LayerDetailsForm
             .Controls.Add(lblTags, 0, 2)
             Me.txtTags.Dock = System.Windows.Forms.DockStyle.Fill
             Me.txtTags.Margin = New System.Windows.Forms.Padding(3, 8, 3, 0)
-            Me.txtTags.PlaceholderText = "concept, hero, retouch, export"
             .Controls.Add(Me.txtTags, 1, 2)
         End With
         layoutRoot.Controls.Add(formGrid, 0, 1)

@@ -68,8 +68,8 @@ Public NotInheritable Class LayerEffectService
                     New Single(4) {},
                     New Single(4) {},
                     New Single(4) {},
-                    {0.0F, 0.0F, 0.0F, alphaScale, 0.0F},
-                    {tint.R / 255.0F, tint.G / 255.0F, tint.B / 255.0F, 0.0F, 1.0F}
+                    New Single() {0.0F, 0.0F, 0.0F, alphaScale, 0.0F},
+                    New Single() {tint.R / 255.0F, tint.G / 255.0F, tint.B / 255.0F, 0.0F, 1.0F}
                 })
                 attrs.SetColorMatrix(cm)
                 g.DrawImage(source, New Rectangle(0, 0, source.Width, source.Height), 0, 0, source.Width, source.Height, GraphicsUnit.Pixel, attrs)

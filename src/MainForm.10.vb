@@ -383,7 +383,7 @@ Partial Public Class MainForm
 
         ' Every EditorTool member is listed, so a new tool appears in the palette without editing
         ' this list.
-        For Each tool As EditorTool In [Enum].GetValues(Of EditorTool)()
+        For Each tool As EditorTool In [Enum].GetValues(GetType(EditorTool))
             catalog.Add(New KeyValuePair(Of String, String)("TOOL:" & tool.ToString(), "Tools • " & tool.ToString()))
         Next
 

@@ -1,6 +1,5 @@
 Imports System.ComponentModel
 Imports System.Security.Cryptography
-Imports System.Windows.Forms.VisualStyles
 Imports System.Xml.Linq
 
 Partial Public Class MainForm
@@ -245,7 +244,6 @@ Partial Public Class MainForm
         ' Each flow break makes the next control start a new row. Without it, headers and the
         ' search box would share a row with the buttons after them.
         toolsPanel.SetFlowBreak(palettePresentation, True)
-        txtToolSearch.PlaceholderText = "Find a tool..."
         txtToolSearch.Width = 320
         txtToolSearch.Margin = New Padding(4, 0, 4, 10)
         toolsPanel.Controls.Add(txtToolSearch)

@@ -46,7 +46,6 @@ Partial Public Class MainForm
         layerPanel.RowStyles.Add(New RowStyle(SizeType.AutoSize))
 
         txtLayerSearch.Dock = DockStyle.Top
-        txtLayerSearch.PlaceholderText = "Filter layers..."
         txtLayerSearch.Margin = New Padding(0, 0, 0, 8)
         layerPanel.Controls.Add(txtLayerSearch, 0, 0)
 
@@ -228,7 +227,6 @@ Partial Public Class MainForm
         cboEffectCategory.Margin = New Padding(0, 0, 0, 6)
         effectsPanel.Controls.Add(cboEffectCategory, 0, 1)
         txtEffectSearch.Dock = DockStyle.Fill
-        txtEffectSearch.PlaceholderText = "Search effects..."
         txtEffectSearch.Margin = New Padding(0, 4, 0, 8)
         effectsPanel.Controls.Add(txtEffectSearch, 0, 2)
         lstEffects.Dock = DockStyle.Fill

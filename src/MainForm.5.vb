@@ -10,11 +10,11 @@ Partial Public Class MainForm
     Private ReadOnly _settingsService As New SettingsService()
 
     Private _settings As New StudioSettings()
-    Private _savedToolsWidth As Integer = DefaultToolsPanelLogical
-    Private _savedInspectorWidth As Integer = DefaultInspectorPanelLogical
+    Private _savedToolsWidth As Single = DefaultToolsPanelLogical
+    Private _savedInspectorWidth As Single = DefaultInspectorPanelLogical
     Private _lastWindowState As FormWindowState = FormWindowState.Normal
-    Private _restoreToolsWidth As Integer = DefaultToolsPanelLogical
-    Private _restoreInspectorWidth As Integer = DefaultInspectorPanelLogical
+    Private _restoreToolsWidth As Single = DefaultToolsPanelLogical
+    Private _restoreInspectorWidth As Single = DefaultInspectorPanelLogical
     Private _toolsPanelVisible As Boolean = True
     Private _inspectorPanelVisible As Boolean = True
     Private _layerListMap As New List(Of Integer)()
@@ -288,7 +288,6 @@ Partial Public Class MainForm
         AddHandler Me.FormClosing, AddressOf MainForm_FormClosing
         AddHandler Me.Resize, AddressOf MainForm_Resize
         AddHandler Me.ResizeEnd, AddressOf MainForm_ResizeEnd
-        AddHandler Me.DpiChanged, AddressOf MainForm_DpiChanged
         ' Both dividers share the same handlers, so each handler has to tell them apart by sender.
         AddHandler toolsDivider.MouseDown, AddressOf PanelDivider_MouseDown
         AddHandler toolsDivider.MouseMove, AddressOf PanelDivider_MouseMove

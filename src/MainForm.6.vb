@@ -563,7 +563,7 @@ Partial Public Class MainForm
         End If
     End Sub
 
-    Private Sub MainForm_DpiChanged(sender As Object, e As DpiChangedEventArgs)
+    Private Sub MainForm_DpiChanged(sender As Object, e As EventArgs)
         ' The relayout is posted so it runs after this DPI change handler has returned.
         BeginInvoke(New Action(Sub()
                                    ApplyFlagshipWorkspaceMetrics()

@@ -1,12 +1,6 @@
 Partial Public Class MainForm
     Inherits CommercialFormBase
 
-    Private Const MinToolsPanelLogical As Single = 160
-    Private Const MaxToolsPanelLogical As Single = 560
-    Private Const MinInspectorPanelLogical As Single = 300
-    Private Const MaxInspectorPanelLogical As Single = 1100
-    Private Const WorkspaceDividerLogical As Single = 10
-
     Private Sub ApplyFlagshipWorkspaceMetrics()
         ' Guards against re-entry from layout and size events raised while the columns are being
         ' set.

@@ -72,7 +72,6 @@ Partial Public Class MainForm
 
         Using dialog As New FolderBrowserDialog()
             dialog.Description = "Choose a folder for visible layer PNG files"
-            dialog.UseDescriptionForTitle = True
             If dialog.ShowDialog(Me) <> DialogResult.OK Then Return
             Try
                 Cursor = Cursors.WaitCursor
@@ -117,7 +116,6 @@ Partial Public Class MainForm
 
         Using dialog As New FolderBrowserDialog()
             dialog.Description = "Choose a folder for the optimized web export pack"
-            dialog.UseDescriptionForTitle = True
             If dialog.ShowDialog(Me) <> DialogResult.OK Then Return
             Try
                 Cursor = Cursors.WaitCursor
@@ -268,7 +266,7 @@ Partial Public Class MainForm
         If Not TryGetEditableSelection(localSelection) Then Return
         ' The snapshot is taken before drawing so Undo restores the original pixels.
         _history.Push(_document, "Fill Selection")
-        Using graphics = Graphics.FromImage(_document.ActiveLayer.Bitmap)
+        Using graphics = Drawing.Graphics.FromImage(_document.ActiveLayer.Bitmap)
             Using brush = New SolidBrush(canvas.PrimaryColor)
                 graphics.FillRectangle(brush, localSelection)
             End Using
@@ -280,7 +278,7 @@ Partial Public Class MainForm
         Dim localSelection As Rectangle
         If Not TryGetEditableSelection(localSelection) Then Return
         _history.Push(_document, "Clear Selection")
-        Using graphics = Graphics.FromImage(_document.ActiveLayer.Bitmap)
+        Using graphics = Drawing.Graphics.FromImage(_document.ActiveLayer.Bitmap)
             ' SourceCopy makes the transparent brush replace the pixels. With the default
             ' SourceOver blending, an alpha-0 brush would leave the layer unchanged.
             graphics.CompositingMode = Drawing2D.CompositingMode.SourceCopy
@@ -311,7 +309,7 @@ Partial Public Class MainForm
                     _history.Push(_document, "Import Layer")
                     ' Image.FromFile keeps the file open until the image is disposed. It is
                     ' disposed as soon as AddImageLayer returns.
-                    Using image = Image.FromFile(dialog.FileName)
+                    Using image = Drawing.Image.FromFile(dialog.FileName)
                         _document.AddImageLayer(image, IO.Path.GetFileNameWithoutExtension(dialog.FileName))
                     End Using
                     MarkDirty("Layer imported")

@@ -65,9 +65,6 @@ Partial Class MainForm
     Friend WithEvents toolsDivider As Panel
     Friend WithEvents inspectorDivider As Panel
 
-    Private Const DefaultToolsPanelLogical As Single = 360
-    Private Const DefaultInspectorPanelLogical As Single = 520
-
     Protected Overrides Sub Dispose(disposing As Boolean)
         If disposing Then
             If components IsNot Nothing Then

@@ -16,13 +16,6 @@ Module Program
         InstallGlobalExceptionHandlers()
 
         Try
-            Try
-                ' A DPI setup failure is only logged, and startup continues with default scaling.
-                Application.SetHighDpiMode(HighDpiMode.PerMonitorV2)
-            Catch ex As Exception
-                AppLogger.LogException("High DPI initialization warning", ex)
-            End Try
-
             Application.EnableVisualStyles()
             Application.SetCompatibleTextRenderingDefault(False)
 

@@ -53,7 +53,6 @@ Partial Class StudioHubForm
             .ColumnStyles.Add(New ColumnStyle(SizeType.Percent, 32.0F))
         End With
         txtSearch.Dock = DockStyle.Fill
-        txtSearch.PlaceholderText = "Search studios, tools, effects, export, recovery, workspace..."
         txtSearch.Font = New Font("Segoe UI", 10.5F)
         txtSearch.Margin = New Padding(0, 0, 10, 0)
         cboCategory.Dock = DockStyle.Fill

@@ -365,9 +365,8 @@ Public NotInheritable Class SettingsService
             File.WriteAllText(temporaryFile, json)
 
             If File.Exists(AppPaths.SettingsFile) Then
-                ' The overwrite flag is needed to replace an existing file, because Move without
-                ' it throws when the target exists.
-                File.Move(temporaryFile, AppPaths.SettingsFile, True)
+                ' Replace swaps in the new file, because Move throws when the target exists.
+                File.Replace(temporaryFile, AppPaths.SettingsFile, Nothing)
             Else
                 File.Move(temporaryFile, AppPaths.SettingsFile)
             End If

@@ -1,0 +1,14 @@
+Imports System.Runtime.CompilerServices
+
+''' <summary>
+''' Control.DeviceDpi for Mono's Windows Forms, which lacks it: the DPI of the screen that the
+''' control is drawn on. Under Mono it does not change while the program runs.
+''' </summary>
+Public Module ControlDpiExtensions
+    <Extension>
+    Public Function DeviceDpi(control As Control) As Integer
+        Using graphics = Drawing.Graphics.FromHwnd(IntPtr.Zero)
+            Return CInt(Math.Round(graphics.DpiX))
+        End Using
+    End Function
+End Module
