@@ -167,7 +167,7 @@ Public Class BatchProcessorForm
         End Using
     End Sub
 
-    Private Shared Function UniqueOutputPath(folderPath As String, baseName As String, extension As String) As String
+    Friend Shared Function UniqueOutputPath(folderPath As String, baseName As String, extension As String) As String
         Dim candidatePath = Path.Combine(folderPath, baseName & extension)
         ' Numbering starts at 2 because the unnumbered name counts as the first. InvariantCulture
         ' keeps the digits ASCII.
