@@ -22,7 +22,8 @@ Public NotInheritable Class ImageFilterService
         Dim pixels = ReadPixels(source)
         Dim luts(2)() As Byte
         For channel = 0 To 2
-            luts(channel) = StretchLut(Histogram(pixels, Function(p, i) p(i + channel)))
+            Dim offset = channel
+            luts(channel) = StretchLut(Histogram(pixels, Function(p, i) p(i + offset)))
         Next
         Return MapChannels(source, pixels, Function(value, channel) luts(channel)(value))
     End Function

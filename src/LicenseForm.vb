@@ -13,8 +13,9 @@ Partial Public Class LicenseForm
         Dim standalone = Application.OpenForms.Count = 0
         ShowInTaskbar = standalone
         StartPosition = If(standalone, FormStartPosition.CenterScreen, FormStartPosition.CenterParent)
-        btnDemo.Visible = allowDemo AndAlso Not ModuleLicense.IsLicensedSession
-        lblDemo.Visible = btnDemo.Visible
+        Dim offerDemo = allowDemo AndAlso Not ModuleLicense.IsLicensedSession
+        btnDemo.Visible = offerDemo
+        lblDemo.Visible = offerDemo
         btnClose.Text = If(standalone, "Exit", "Close")
         lblMachine.Text = "Machine ID: " & ModuleLicense.MachineId
         ShowResult(ModuleLicense.CheckLocalLicense())
