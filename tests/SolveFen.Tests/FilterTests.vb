@@ -23,9 +23,9 @@ Public Class FilterTests
         Using source = Sample()
             Dim before = Pixels(source).Select(Function(c) c.ToArgb()).ToArray()
             Dim opaqueBefore = before.Skip(4 * 24).ToArray()
-            For Each run In UniverseEffectService.EffectNames.Select(Function(n) Function() UniverseEffectService.Apply(n, source)).
+            For Each applyEffect In UniverseEffectService.EffectNames.Select(Function(n) Function() UniverseEffectService.Apply(n, source)).
                             Concat(LegendaryEffectService.EffectNames.Select(Function(n) Function() LegendaryEffectService.Apply(n, source)))
-                Using result = run()
+                Using result = applyEffect()
                     Assert.Equal(source.Size, result.Size)
                     Assert.NotEqual(before, Pixels(result).Select(Function(c) c.ToArgb()).ToArray())
                 End Using

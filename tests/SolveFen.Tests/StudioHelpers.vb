@@ -1,0 +1,96 @@
+''' <summary>
+''' Opens the studio as Program does (the licence check first, answered with Continue in Demo)
+''' on a small blank canvas, and drives it through its menus.
+''' </summary>
+Friend Module StudioHelpers
+    Friend Function OpenStudio() As MainForm
+        Dim service As New SettingsService()
+        Dim settings = service.Load()
+        settings.DefaultWidth = 48
+        settings.DefaultHeight = 32
+        settings.OpenRecoveryCenterOnStartup = False
+        settings.AutosaveEnabled = False
+        settings.StartMaximized = False
+        service.Save(settings)
+        If Not ModuleLicense.IsLicensed AndAlso Not ModuleLicense.HasApplicationAccess Then
+            Using dialog As New LicenseForm(True)
+                WithDialogs(Sub(form) Field(Of Button)(form, "btnDemo").PerformClick(), Sub() dialog.ShowDialog())
+            End Using
+        End If
+        Dim studio As New MainForm()
+        studio.Show()
+        Application.DoEvents()
+        Return studio
+    End Function
+
+    Friend Function Document(studio As MainForm) As ProjectDocument
+        Return Field(Of ProjectDocument)(studio, "_document")
+    End Function
+
+    Friend Function Canvas(studio As MainForm) As CanvasControl
+        Return Field(Of CanvasControl)(studio, "canvas")
+    End Function
+
+    Friend Function Status(studio As MainForm) As String
+        Return Field(Of ToolStripStatusLabel)(studio, "lblStatus").Text
+    End Function
+
+    Friend Function MenuItem(studio As MainForm, ParamArray path As String()) As ToolStripMenuItem
+        Dim items = Field(Of MenuStrip)(studio, "menuMain").Items
+        Dim item As ToolStripMenuItem = Nothing
+        For Each caption In path
+            item = items.OfType(Of ToolStripMenuItem)().First(Function(i) i.Text = caption OrElse i.Text.Replace("&", "") = caption)
+            items = item.DropDownItems
+        Next
+        Return item
+    End Function
+
+    ''' <summary>
+    ''' Clicks the menu item and answers every window it opens with respond.
+    ''' </summary>
+    Friend Function Run(studio As MainForm, respond As Action(Of Form), ParamArray path As String()) As List(Of String)
+        Return WithDialogs(respond, Sub() MenuItem(studio, path).PerformClick())
+    End Function
+
+    Friend Function Run(studio As MainForm, ParamArray path As String()) As List(Of String)
+        Return Run(studio, AddressOf CloseWindow, path)
+    End Function
+
+    ''' <summary>
+    ''' Sets the named controls of a dialog (NumericUpDown, TrackBar, CheckBox, ComboBox or
+    ''' TextBox), then presses its OK button.
+    ''' </summary>
+    Friend Function Answer(ParamArray values As Object()) As Action(Of Form)
+        Return Sub(dialog)
+                   For index = 0 To values.Length - 1 Step 2
+                       Dim control = Field(Of Control)(dialog, CStr(values(index)))
+                       Dim value = values(index + 1)
+                       If TypeOf control Is NumericUpDown Then DirectCast(control, NumericUpDown).Value = Convert.ToDecimal(value)
+                       If TypeOf control Is TrackBar Then DirectCast(control, TrackBar).Value = CInt(value)
+                       If TypeOf control Is CheckBox Then DirectCast(control, CheckBox).Checked = CBool(value)
+                       If TypeOf control Is ComboBox Then DirectCast(control, ComboBox).SelectedItem = value
+                       If TypeOf control Is TextBox Then control.Text = CStr(value)
+                   Next
+                   Ok(dialog)
+               End Sub
+    End Function
+
+    Friend Sub Ok(dialog As Form)
+        AllControls(dialog).OfType(Of Button)().First(Function(b) b.DialogResult = DialogResult.OK).PerformClick()
+    End Sub
+
+    ''' <summary>
+    ''' Replaces the active layer with FilterTests.Sample scaled to the canvas.
+    ''' </summary>
+    Friend Sub PaintSample(studio As MainForm)
+        Dim layer = Document(studio).ActiveLayer
+        Using sample = FilterTests.Sample(), graphics = Drawing.Graphics.FromImage(layer.Bitmap)
+            graphics.CompositingMode = Drawing2D.CompositingMode.SourceCopy
+            graphics.DrawImage(sample, New Rectangle(0, 0, layer.Bitmap.Width, layer.Bitmap.Height))
+        End Using
+    End Sub
+
+    Friend Function Pixels(bitmap As Bitmap) As Integer()
+        Return FilterTests.Pixels(bitmap).Select(Function(c) c.ToArgb()).ToArray()
+    End Function
+End Module
