@@ -35,7 +35,9 @@ Public NotInheritable Class CreativeTransformService
             ' copy starts at x = 2, overlapping that column.
             Dim leftWidth = Math.Max(1, (image.Width + 1) \ 2)
             Using left = image.Clone(New Rectangle(0, 0, leftWidth, image.Height), PixelFormat.Format32bppArgb)
-                Using mirroredLeft = New Bitmap(left)
+                ' A clone, not New Bitmap(left): Mono's libgdiplus does not flip a bitmap that
+                ' has been drawn on.
+                Using mirroredLeft = CType(left.Clone(), Bitmap)
                     mirroredLeft.RotateFlip(RotateFlipType.RotateNoneFlipX)
                     Using g = Graphics.FromImage(result)
                         g.DrawImageUnscaled(left, 0, 0)
@@ -53,7 +55,7 @@ Public NotInheritable Class CreativeTransformService
             ' Same rounding as the horizontal mirror, applied to the height.
             Dim topHeight = Math.Max(1, (image.Height + 1) \ 2)
             Using top = image.Clone(New Rectangle(0, 0, image.Width, topHeight), PixelFormat.Format32bppArgb)
-                Using mirroredTop = New Bitmap(top)
+                Using mirroredTop = CType(top.Clone(), Bitmap)
                     mirroredTop.RotateFlip(RotateFlipType.RotateNoneFlipY)
                     Using g = Graphics.FromImage(result)
                         g.DrawImageUnscaled(top, 0, 0)
@@ -73,7 +75,7 @@ Public NotInheritable Class CreativeTransformService
             Dim tileWidth = Math.Max(1, (image.Width + 1) \ 2)
             Dim tileHeight = Math.Max(1, (image.Height + 1) \ 2)
             Using tile = image.Clone(New Rectangle(0, 0, tileWidth, tileHeight), PixelFormat.Format32bppArgb)
-                Using topRight = New Bitmap(tile), bottomLeft = New Bitmap(tile), bottomRight = New Bitmap(tile)
+                Using topRight = CType(tile.Clone(), Bitmap), bottomLeft = CType(tile.Clone(), Bitmap), bottomRight = CType(tile.Clone(), Bitmap)
                     topRight.RotateFlip(RotateFlipType.RotateNoneFlipX)
                     bottomLeft.RotateFlip(RotateFlipType.RotateNoneFlipY)
                     bottomRight.RotateFlip(RotateFlipType.RotateNoneFlipXY)

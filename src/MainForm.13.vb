@@ -176,8 +176,14 @@ Partial Public Class MainForm
     Private Sub mnuCopyMerged_Click(sender As Object, e As EventArgs)
         If _document Is Nothing Then Return
         Try
+            ' A PNG copy keeps the alpha channel. The plain image is decoded from it and kept
+            ' undisposed with its stream: Mono's clipboard reads it only when it is pasted.
             Using composite = _document.RenderComposite(True)
-                Clipboard.SetImage(composite)
+                Dim png As New IO.MemoryStream()
+                composite.Save(png, ImageFormat.Png)
+                Dim data As New DataObject("PNG", png)
+                data.SetImage(Image.FromStream(New IO.MemoryStream(png.ToArray())))
+                Clipboard.SetDataObject(data, True)
             End Using
             lblStatus.Text = "Merged composite copied to clipboard"
         Catch ex As Exception
@@ -187,17 +193,14 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub mnuPasteLayer_Click(sender As Object, e As EventArgs)
-        ' Ctrl+V is this item's shortcut; in a text box it still pastes text.
-        If TypeOf ActiveControl Is TextBoxBase Then
-            DirectCast(ActiveControl, TextBoxBase).Paste()
-            Return
-        End If
         If _document Is Nothing Then Return
-        If Not Clipboard.ContainsImage() Then
-            MessageBox.Show(Me, "The clipboard does not contain an image.", "Paste as Layer", MessageBoxButtons.OK, MessageBoxIcon.Information)
-            Return
-        End If
-        Using image = Clipboard.GetImage()
+        ' A PNG keeps the alpha channel, so it is taken before the plain image.
+        Dim png = TryCast(Clipboard.GetData("PNG"), IO.Stream)
+        Using image = If(png IsNot Nothing, Drawing.Image.FromStream(png), Clipboard.GetImage())
+            If image Is Nothing Then
+                MessageBox.Show(Me, "The clipboard does not contain an image.", "Paste as Layer", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Return
+            End If
             AddGeneratedLayer(image, "Pasted Layer", "Paste Layer", "Clipboard pasted as new layer")
         End Using
     End Sub

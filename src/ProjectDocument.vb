@@ -501,12 +501,12 @@ Public NotInheritable Class ProjectDocument
     Public Sub Flip(horizontal As Boolean)
         For Each layer In Layers
             If horizontal Then
-                layer.Bitmap.RotateFlip(RotateFlipType.RotateNoneFlipX)
+                FlipLayerBitmap(layer, RotateFlipType.RotateNoneFlipX)
                 ' Width is unchanged by the flip, so this mirrors the layer's span across the
                 ' canvas. Example: canvas 100, layer 20 wide at 5 ends up at 75.
                 layer.OffsetX = CanvasSize.Width - layer.OffsetX - layer.Bitmap.Width
             Else
-                layer.Bitmap.RotateFlip(RotateFlipType.RotateNoneFlipY)
+                FlipLayerBitmap(layer, RotateFlipType.RotateNoneFlipY)
                 layer.OffsetY = CanvasSize.Height - layer.OffsetY - layer.Bitmap.Height
             End If
         Next
@@ -530,6 +530,18 @@ Public NotInheritable Class ProjectDocument
                 savedSelection.Bounds = New Rectangle(b.X, CanvasSize.Height - b.Bottom, b.Width, b.Height)
             End If
         Next
+    End Sub
+
+    ''' <summary>
+    ''' Mono's libgdiplus leaves a bitmap that has been drawn on unchanged when it is flipped in
+    ''' place, so a copy is flipped and replaces the layer's bitmap.
+    ''' </summary>
+    Private Shared Sub FlipLayerBitmap(layer As ImageLayer, flip As RotateFlipType)
+        Dim flipped = CType(layer.Bitmap.Clone(), Bitmap)
+        flipped.RotateFlip(flip)
+        Dim previous = layer.Bitmap
+        layer.Bitmap = flipped
+        previous.Dispose()
     End Sub
 
     Public Sub TransformActiveLayer(newSize As Size, newOffset As Point, interpolation As InterpolationMode)

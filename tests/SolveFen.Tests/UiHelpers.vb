@@ -20,7 +20,10 @@ Friend Module UiHelpers
                                            If form.Modal AndAlso form.Visible AndAlso Not seen.Contains(form) Then
                                                seen.Add(form)
                                                texts.Add(form.Text & ": " & String.Join(" ", AllControls(form).OfType(Of Label)().Select(Function(l) l.Text)) & MessageText(form))
-                                               respond(form)
+                                               ' Posted, so that the tick ends first and the timer
+                                               ' can answer a dialog that respond opens in turn.
+                                               Dim target = form
+                                               form.BeginInvoke(New Action(Sub() respond(target)))
                                            End If
                                        Next
                                    End Sub
