@@ -408,10 +408,23 @@ Partial Public Class MainForm
         SetMenuCheck("mnuFuturisticFrame", _settings.ShowFuturisticFrame)
     End Sub
 
+    ''' <summary>
+    ''' Items.Find(name, True), which Mono's Windows Forms does not carry into drop-down menus.
+    ''' </summary>
+    Private Shared Function FindMenuItems(items As ToolStripItemCollection, itemName As String) As ToolStripItem()
+        Dim found As New List(Of ToolStripItem)()
+        For Each item As ToolStripItem In items
+            If item.Name = itemName Then found.Add(item)
+            Dim dropDown = TryCast(item, ToolStripDropDownItem)
+            If dropDown IsNot Nothing Then found.AddRange(FindMenuItems(dropDown.DropDownItems, itemName))
+        Next
+        Return found.ToArray()
+    End Function
+
     Private Sub SetMenuCheck(ByVal itemName As String, ByVal isChecked As Boolean)
         ' Searches nested menu items too and uses only the first match. A missing or non-menu item
         ' is ignored.
-        Dim items As ToolStripItem() = menuMain.Items.Find(itemName, True)
+        Dim items As ToolStripItem() = FindMenuItems(menuMain.Items, itemName)
         If items.Length <> 0 Then
             Dim menu = TryCast(items(0), ToolStripMenuItem)
             If menu IsNot Nothing Then

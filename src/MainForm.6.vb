@@ -13,7 +13,7 @@ Partial Public Class MainForm
     Private Sub RefreshRecentProjectsMenu()
         ' The search covers nested menus. If the item is missing, or is not a menu item, nothing
         ' is rebuilt.
-        Dim menuItems As ToolStripItem() = menuMain.Items.Find("mnuRecentProjects", True)
+        Dim menuItems As ToolStripItem() = FindMenuItems(menuMain.Items, "mnuRecentProjects")
         If menuItems.Length = 0 Then Exit Sub
 
         Dim recentMenu = TryCast(menuItems(0), ToolStripMenuItem)
