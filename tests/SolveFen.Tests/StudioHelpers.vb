@@ -58,10 +58,15 @@ Friend Module StudioHelpers
 
     ''' <summary>
     ''' Sets the named controls of a dialog (NumericUpDown, TrackBar, CheckBox, ComboBox or
-    ''' TextBox), then presses its OK button.
+    ''' TextBox), then presses its OK button. A window without the first control, such as a
+    ''' message box that follows, is closed.
     ''' </summary>
     Friend Function Answer(ParamArray values As Object()) As Action(Of Form)
         Return Sub(dialog)
+                   If values.Length > 0 AndAlso dialog.GetType().GetProperty(CStr(values(0)), Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic) Is Nothing Then
+                       CloseWindow(dialog)
+                       Return
+                   End If
                    For index = 0 To values.Length - 1 Step 2
                        Dim control = Field(Of Control)(dialog, CStr(values(index)))
                        Dim value = values(index + 1)
