@@ -99,3 +99,25 @@ Friend Module StudioHelpers
         Return FilterTests.Pixels(bitmap).Select(Function(c) c.ToArgb()).ToArray()
     End Function
 End Module
+
+''' <summary>
+''' Drives the canvas with the mouse, in image coordinates.
+''' </summary>
+Friend Module CanvasMouse
+    Private Function Client(canvas As CanvasControl, x As Single, y As Single) As Point
+        Dim point = CType(canvas.GetType().GetMethod("ImageToClient", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(canvas, {New PointF(x + 0.5F, y + 0.5F)}), PointF)
+        Return New Point(CInt(Math.Floor(point.X)), CInt(Math.Floor(point.Y)))
+    End Function
+
+    Private Sub Raise(canvas As CanvasControl, name As String, location As Point)
+        canvas.GetType().GetMethod(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(canvas, {New MouseEventArgs(MouseButtons.Left, 1, location.X, location.Y, 0)})
+    End Sub
+
+    Friend Sub Drag(canvas As CanvasControl, tool As EditorTool, fromX As Single, fromY As Single, toX As Single, toY As Single)
+        canvas.Tool = tool
+        Raise(canvas, "OnMouseDown", Client(canvas, fromX, fromY))
+        Raise(canvas, "OnMouseMove", Client(canvas, (fromX + toX) / 2, (fromY + toY) / 2))
+        Raise(canvas, "OnMouseMove", Client(canvas, toX, toY))
+        Raise(canvas, "OnMouseUp", Client(canvas, toX, toY))
+    End Sub
+End Module
