@@ -39,9 +39,9 @@ Public Class CanvasToolTests
             Drag(canvas, EditorTool.Move, 10, 10, 15, 13)
             Assert.Equal(New Point(5, 3), New Point(layer.OffsetX, layer.OffsetY))
             layer.IsLocked = True
-            Dim messages = WithDialogs(AddressOf CloseWindow, Sub() Drag(canvas, EditorTool.Move, 10, 10, 20, 20))
+            Drag(canvas, EditorTool.Move, 10, 10, 20, 20)
             Assert.Equal(New Point(5, 3), New Point(layer.OffsetX, layer.OffsetY))
-            Assert.Contains(messages, Function(m) m.Contains("locked"))
+            Assert.Contains("locked", Status(studio))
             Dim pan = Field(Of PointF)(canvas, "_pan")
             Drag(canvas, EditorTool.Hand, 10, 10, 20, 20)
             Assert.NotEqual(pan, Field(Of PointF)(canvas, "_pan"))

@@ -4,14 +4,7 @@
 ''' </summary>
 Friend Module StudioHelpers
     Friend Function OpenStudio() As MainForm
-        Dim service As New SettingsService()
-        Dim settings = service.Load()
-        settings.DefaultWidth = 48
-        settings.DefaultHeight = 32
-        settings.OpenRecoveryCenterOnStartup = False
-        settings.AutosaveEnabled = False
-        settings.StartMaximized = False
-        service.Save(settings)
+        Call New SettingsService().Save(New StudioSettings With {.DefaultWidth = 48, .DefaultHeight = 32, .OpenRecoveryCenterOnStartup = False, .AutosaveEnabled = False, .StartMaximized = False})
         If Not ModuleLicense.IsLicensed AndAlso Not ModuleLicense.HasApplicationAccess Then
             Using dialog As New LicenseForm(True)
                 WithDialogs(Sub(form) Field(Of Button)(form, "btnDemo").PerformClick(), Sub() dialog.ShowDialog())
