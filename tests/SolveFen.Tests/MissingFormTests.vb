@@ -3,17 +3,13 @@ Imports System.Reflection
 Imports System.Security.Cryptography
 
 Public Class MissingFormTests
-    Private Shared Function CallPrivate(target As Object, name As String, ParamArray args As Object()) As Object
-        Return target.GetType().GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(target, args)
-    End Function
-
     <Fact>
     Public Sub TheTextToolRefusesEmptyTextThenDrawsTheEnteredText()
         Using studio = OpenStudio()
             Dim canvas = StudioHelpers.Canvas(studio)
             canvas.Tool = EditorTool.Text
             canvas.PrimaryColor = Color.Red
-            Dim client = CType(CallPrivate(canvas, "ImageToClient", New PointF(2, 2)), PointF)
+            Dim client = CType(canvas.GetType().GetMethod("ImageToClient", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(canvas, {New PointF(2, 2)}), PointF)
             Dim messages = WithDialogs(Sub(dialog)
                                            If TypeOf dialog IsNot TextInputDialog Then
                                                CloseWindow(dialog)

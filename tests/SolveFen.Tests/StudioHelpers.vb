@@ -114,3 +114,12 @@ Friend Module CanvasMouse
         Raise(canvas, "OnMouseUp", Client(canvas, toX, toY))
     End Sub
 End Module
+
+Friend Module WindowAnswers
+    ''' <summary>
+    ''' Presses the button with this caption (a message box's "Yes" or "No", say).
+    ''' </summary>
+    Friend Function Press(caption As String) As Action(Of Form)
+        Return Sub(window) AllControls(window).OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = caption).PerformClick()
+    End Function
+End Module

@@ -54,6 +54,13 @@ Friend Module UiHelpers
         Throw New MissingMemberException(owner.GetType().Name, name)
     End Function
 
+    ''' <summary>
+    ''' Calls a private method, as the form's own events would.
+    ''' </summary>
+    Friend Sub CallPrivate(target As Object, name As String, ParamArray args As Object())
+        target.GetType().GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(target, args)
+    End Sub
+
     Friend Function AllControls(parent As Control) As IEnumerable(Of Control)
         Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
     End Function
