@@ -14,11 +14,19 @@ Friend Module UiHelpers
     Friend Function WithDialogs(respond As Action(Of Form), action As Action) As List(Of String)
         Dim seen As New List(Of Form)()
         Dim texts As New List(Of String)()
+        Dim answered As New Dictionary(Of Form, DateTime)()
         Using timer As New Timer With {.Interval = 80}
             AddHandler timer.Tick, Sub()
+                                       ' A window still open 20 s after it was answered is closed, so a
+                                       ' job that fails to close it fails its test instead of hanging.
+                                       For Each stuck In answered.Where(Function(entry) entry.Value.AddSeconds(20) < DateTime.Now AndAlso entry.Key.Visible).Select(Function(entry) entry.Key).ToArray()
+                                           answered.Remove(stuck)
+                                           CloseWindow(stuck)
+                                       Next
                                        For Each form In Application.OpenForms.Cast(Of Form)().ToArray()
                                            If form.Modal AndAlso form.Visible AndAlso Not seen.Contains(form) Then
                                                seen.Add(form)
+                                               answered(form) = DateTime.Now
                                                texts.Add(form.Text & ": " & String.Join(" ", AllControls(form).OfType(Of Label)().Select(Function(l) l.Text)) & MessageText(form))
                                                ' Posted, so that the tick ends first and the timer
                                                ' can answer a dialog that respond opens in turn.
