@@ -68,3 +68,35 @@ Public Class CanvasToolTests
         End Using
     End Sub
 End Class
+
+Public Class KeyAndColourTests
+    <Fact>
+    Public Sub ToolLetterAndBracketKeysChangeToolAndBrushSize()
+        Using studio = OpenStudio()
+            Dim canvas = StudioHelpers.Canvas(studio)
+            studio.ActiveControl = canvas
+            Dim size = canvas.BrushSize
+            For Each key In {Keys.R, Keys.OemCloseBrackets, Keys.OemCloseBrackets, Keys.OemOpenBrackets}
+                CallPrivate(studio, "MainForm_KeyDown", studio, New KeyEventArgs(key))
+            Next
+            Assert.Equal(EditorTool.Rectangle, canvas.Tool)
+            Assert.Equal(size + 1, canvas.BrushSize)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheColourPickersSetForegroundAndBackground()
+        Using studio = OpenStudio()
+            Dim canvas = StudioHelpers.Canvas(studio)
+            For Each swatch In {"btnPrimaryColorToolbar", "btnSecondaryColorToolbar"}
+                WithDialogs(Sub(window)
+                                Dim dialog = DirectCast(window.GetType().GetField("owner", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(window), ColorDialog)
+                                dialog.Color = Color.FromArgb(255, 10, 200, 30)
+                                Press("OK")(window)
+                            End Sub, Sub() Field(Of ToolStripButton)(studio, swatch).PerformClick())
+            Next
+            Assert.Equal(Color.FromArgb(255, 10, 200, 30).ToArgb(), canvas.PrimaryColor.ToArgb())
+            Assert.Equal(Color.FromArgb(255, 10, 200, 30).ToArgb(), canvas.SecondaryColor.ToArgb())
+        End Using
+    End Sub
+End Class
