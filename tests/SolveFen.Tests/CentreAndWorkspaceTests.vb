@@ -56,6 +56,30 @@ Public Class CentreAndWorkspaceTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The divider reads the real mouse button, so xdotool presses and drags it on the X display.
+    ''' </summary>
+    <Fact>
+    Public Sub DraggingTheToolsDividerWidensTheToolsPanel()
+        Using studio = OpenStudio()
+            studio.Bounds = New Rectangle(0, 0, 1500, 900)
+            Application.DoEvents()
+            Dim divider = Field(Of Panel)(studio, "toolsDivider")
+            Dim columns = Field(Of TableLayoutPanel)(studio, "rootLayout").ColumnStyles
+            Dim width = columns(0).Width
+            Dim start = divider.PointToScreen(New Point(divider.Width \ 2, divider.Height \ 2))
+            For Each command In {$"mousemove {start.X} {start.Y} mousedown 1", $"mousemove {start.X + 40} {start.Y}", $"mousemove {start.X + 80} {start.Y} mouseup 1"}
+                Diagnostics.Process.Start("xdotool", command).WaitForExit()
+                Dim until = DateTime.Now.AddMilliseconds(400)
+                While DateTime.Now < until
+                    Application.DoEvents()
+                End While
+            Next
+            Assert.True(columns(0).Width > width + 40, $"{width} -> {columns(0).Width}")
+            Assert.Equal(CInt(columns(0).Width), New SettingsService().Load().ToolRailWidth)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub StudioHubAndCommandPaletteRunTheChosenCommand()
         Using studio = OpenStudio()

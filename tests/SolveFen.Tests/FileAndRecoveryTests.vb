@@ -49,16 +49,29 @@ Public Class FileAndRecoveryTests
     End Sub
 
     <Fact>
-    Public Sub FileDialogsThatAreCancelledChangeNothing()
-        Using studio = OpenStudio()
-            Dim document = StudioHelpers.Document(studio)
-            For Each path In {({"File", "Open Project..."}), ({"File", "Open Image as Document..."}), ({"File", "Save As..."})}
-                Dim shown = Run(studio, path)
-                Assert.Single(shown)
-                Assert.Same(document, StudioHelpers.Document(studio))
-            Next
-            Assert.Null(document.FilePath)
+    Public Sub SaveAsOpenProjectOpenImageAndImportLayerGoThroughTheFileDialogs()
+        Dim folder = Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N"))).FullName
+        Dim image = IO.Path.Combine(folder, "shot.png")
+        Using sample = FilterTests.Sample()
+            sample.Save(image, Imaging.ImageFormat.Png)
         End Using
+        Using studio = OpenStudio()
+            Run(studio, "Layer", "New Layer")
+            Run(studio, ChooseFile(IO.Path.Combine(folder, "Saved.zdps")), "File", "Save As...")
+            Assert.Equal(IO.Path.Combine(folder, "Saved.zdps"), Document(studio).FilePath)
+            Assert.Equal("Saved", Document(studio).Name)
+            Run(studio, ChooseFile(image), "File", "Open Image as Document...")
+            Assert.Equal(New Size(24, 16), Document(studio).CanvasSize)
+            Run(studio, ChooseFile(image), "File", "Import Image as Layer...")
+            Assert.Equal({"Image", "shot"}, Document(studio).Layers.Select(Function(l) l.Name).ToArray())
+            Dim asked = Run(studio, Sub(window)
+                                        If window.Text = "Unsaved Changes" Then Press("No")(window) Else ChooseFile(IO.Path.Combine(folder, "Saved.zdps"))(window)
+                                    End Sub, "File", "Open Project...")
+            Assert.Contains("Save changes to shot?", asked(0))
+            Assert.Equal(2, Document(studio).Layers.Count)
+            Assert.Equal(New Size(48, 32), Document(studio).CanvasSize)
+        End Using
+        Directory.Delete(folder, True)
     End Sub
 
     <Fact>

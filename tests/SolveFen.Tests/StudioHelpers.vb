@@ -123,3 +123,27 @@ Friend Module WindowAnswers
         Return Sub(window) AllControls(window).OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = caption).PerformClick()
     End Function
 End Module
+
+''' <summary>
+''' Answers Mono's file dialogs as a user does: xdotool clicks the file-name box, types the path
+''' and presses Enter on the X display. Any other window is closed.
+''' </summary>
+Friend Module FileDialogs
+    Friend Function ChooseFile(path As String) As Action(Of Form)
+        Return Sub(window)
+                   Dim nameBox = AllControls(window).OfType(Of ComboBox)().FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
+                   If nameBox Is Nothing OrElse window.GetType().GetField("owner", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic) Is Nothing Then
+                       CloseWindow(window)
+                       Return
+                   End If
+                   Dim point = nameBox.PointToScreen(New Point(20, nameBox.Height \ 2))
+                   Dim typing As New Threading.Thread(Sub()
+                                                          For Each command In {$"mousemove {point.X} {point.Y} click 1", "key ctrl+a", $"type --delay 10 {path}", "key Return"}
+                                                              Diagnostics.Process.Start("xdotool", command).WaitForExit()
+                                                              Threading.Thread.Sleep(200)
+                                                          Next
+                                                      End Sub)
+                   typing.Start()
+               End Sub
+    End Function
+End Module
