@@ -22,7 +22,7 @@ Public NotInheritable Class AdaptiveResolutionService
 
     Public Shared Sub Register(form As Form)
         If form Is Nothing OrElse Not RegisteredForms.Add(form) Then Return
-        AddHandler form.FormClosed, Sub() RegisteredForms.Remove(form)
+        AddHandler form.Disposed, Sub() RegisteredForms.Remove(form)
     End Sub
 
     ''' <summary>
