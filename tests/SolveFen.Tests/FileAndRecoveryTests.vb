@@ -74,6 +74,31 @@ Public Class FileAndRecoveryTests
         Directory.Delete(folder, True)
     End Sub
 
+    ''' <summary>
+    ''' The program runs as its own process, as a file manager starts it; xdotool clicks Continue
+    ''' in Demo on its licence dialog (Mono gives each control an X window named by its text).
+    ''' </summary>
+    <Fact>
+    Public Sub AProjectPassedOnTheCommandLineOpensAfterTheLicenceCheck()
+        Dim path = SavedProject("CommandLinePoster", 1)
+        Dim program = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("mono", $"""{IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SolveFen.exe")}"" ""{path}""") With {.UseShellExecute = False})
+        Try
+            Dim button = XdoTool("search --sync --name ""^Continue in Demo$""")
+            XdoTool($"mousemove --window {button} 20 20 click 1")
+            Assert.NotEqual("", XdoTool("search --sync --name ""^CommandLinePoster """))
+        Finally
+            program.Kill()
+        End Try
+    End Sub
+
+    Private Shared Function XdoTool(arguments As String) As String
+        Using tool = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("xdotool", arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            ' A search that finds nothing within a minute gives an empty answer.
+            If Not tool.WaitForExit(60000) Then tool.Kill()
+            Return If(tool.StandardOutput.ReadLine(), "").Trim()
+        End Using
+    End Function
+
     <Fact>
     Public Sub ExitAsksAboutUnsavedChanges()
         Using studio = OpenStudio()
