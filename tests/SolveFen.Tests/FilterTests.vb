@@ -108,6 +108,22 @@ Public Class FilterTests
     End Sub
 
     <Fact>
+    Public Sub MirrorQuadrantsMirrorsTheTopLeftQuadrantIntoTheOthers()
+        Using source As New Bitmap(8, 8, PixelFormat.Format32bppArgb)
+            Using g = Graphics.FromImage(source)
+                g.Clear(Color.Black)
+                g.FillRectangle(Brushes.Red, 0, 0, 1, 1)
+            End Using
+            Using mirrored = CreativeTransformService.ApplySymmetry(source, "Mirror Quadrants", 0)
+                For Each corner In {New Point(7, 0), New Point(0, 7), New Point(7, 7)}
+                    Assert.Equal(Color.Red.ToArgb(), mirrored.GetPixel(corner.X, corner.Y).ToArgb())
+                Next
+                Assert.Equal(Color.Black.ToArgb(), mirrored.GetPixel(4, 0).ToArgb())
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ReplaceColorChangesOnlyColoursWithinTolerance()
         Using source As New Bitmap(3, 1, PixelFormat.Format32bppArgb)
             source.SetPixel(0, 0, Color.FromArgb(200, 255, 0, 0))
