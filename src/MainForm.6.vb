@@ -531,6 +531,7 @@ Partial Public Class MainForm
         Try
             BeginInvoke(New Action(
                 Sub()
+                    _restoreWorkspaceQueued = False
                     ' The form can be closed between posting and running, so disposal is checked
                     ' again when the callback runs, not only when it is queued.
                     If generation <> _workspaceRestoreGeneration OrElse IsDisposed OrElse Disposing Then Exit Sub

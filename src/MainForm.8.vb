@@ -474,15 +474,15 @@ Partial Public Class MainForm
                 path = dialog.FileName
             End Using
         End If
+        ' Capture the pre-save document name so the previous recovery sidecar
+        ' can be removed after _files.Save() succeeds.
+        Dim originalDocumentName As String = _document.Name
         Try
             Cursor = Cursors.WaitCursor
-            ' Capture the pre-save document name so the previous recovery sidecar
-            ' can be removed after _files.Save() succeeds.
-            Dim originalDocumentName As String = _document.Name
-            ' The name, recent list and dirty flag change only after Save returns. A failed save
-            ' leaves them as they were.
-            _files.Save(_document, path, True)
+            ' The file carries the new name. The recent list and dirty flag change only after Save
+            ' returns, and a failed save puts the old name back.
             _document.Name = IO.Path.GetFileNameWithoutExtension(path)
+            _files.Save(_document, path, True)
             RegisterRecentProject(path)
             ' Recovery files are removed under both the old and new names because the save can
             ' rename the document.
@@ -493,6 +493,7 @@ Partial Public Class MainForm
             lblStatus.Text = "Saved"
             Return True
         Catch ex As Exception
+            _document.Name = originalDocumentName
             AppLogger.LogException("Save project failed", ex)
             MessageBox.Show(Me, ex.Message, "Save Project", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False

@@ -51,6 +51,7 @@ Public Partial Class PreferencesForm
         ' object. RecentProjects gets its own list for the same reason. DefaultWidth and
         ' DefaultHeight have no control here, so they pass through unchanged.
         _settings = New StudioSettings() With {
+            .SettingsSchemaVersion = settings.SettingsSchemaVersion,
             .AutosaveEnabled = settings.AutosaveEnabled,
             .AutosaveMinutes = settings.AutosaveMinutes,
             .HistoryDepth = settings.HistoryDepth,

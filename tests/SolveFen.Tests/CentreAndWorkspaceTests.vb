@@ -20,6 +20,7 @@ Public Class CentreAndWorkspaceTests
     <Fact>
     Public Sub WindowTogglesDesignerCentreAndPreferencesShapeTheWorkspace()
         Using studio = OpenStudio()
+            studio.Bounds = New Rectangle(0, 0, 1500, 900)
             Run(studio, "Window", "Tools Panel")
             Assert.False(Field(Of Panel)(studio, "toolsHost").Visible)
             Run(studio, "Window", "Tools Panel")
@@ -28,9 +29,13 @@ Public Class CentreAndWorkspaceTests
             Assert.False(Field(Of StatusStrip)(studio, "statusMain").Visible)
             Run(studio, Answer("nudToolWidth", 420), "Window", "Flagship Mastered Technology Workspace Center...")
             Assert.Equal(420, New SettingsService().Load().ToolRailWidth)
-            Run(studio, Answer("chkGrid", True, "nudGridSize", 16), "Edit", "Preferences...")
+            Run(studio, Answer("chkGrid", True, "nudGridSize", 16, "nudToolRailWidth", 300, "nudInspectorWidth", 600), "Edit", "Preferences...")
             Assert.True(StudioHelpers.Canvas(studio).ShowGrid)
             Assert.Equal(16, StudioHelpers.Canvas(studio).GridSize)
+            Dim settings = New SettingsService().Load()
+            Assert.Equal({300, 600}, {settings.ToolRailWidth, settings.InspectorWidth})
+            Dim columns = Field(Of TableLayoutPanel)(studio, "rootLayout").ColumnStyles
+            Assert.Equal({300.0F, 600.0F}, {columns(0).Width, columns(4).Width})
         End Using
     End Sub
 
@@ -41,14 +46,16 @@ Public Class CentreAndWorkspaceTests
             Run(studio, "Window", "Workspace Preset", "Studio Wide Panels")
             Dim columns = Field(Of TableLayoutPanel)(studio, "rootLayout").ColumnStyles
             Dim wide = columns(0).Width
-            For Each round In {1, 2}
-                studio.WindowState = FormWindowState.Minimized
-                Application.DoEvents()
-                studio.WindowState = FormWindowState.Normal
+            ' Xvfb has no window manager to minimise the window, so each round leaves the form as
+            ' its minimised Resize does, then restores it at another width.
+            For Each width In {1300, 1500}
+                CallPrivate(studio, "CaptureWorkspacePanelSnapshot")
+                GetType(MainForm).GetField("_lastWindowState", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(studio, FormWindowState.Minimized)
+                studio.Width = width
                 For pump = 1 To 5
                     Application.DoEvents()
                 Next
-                Assert.Equal(wide, columns(0).Width)
+                Assert.Equal(width = 1500, columns(0).Width = wide)
             Next
             CallPrivate(studio, "PanelDivider_DoubleClick", Field(Of Panel)(studio, "toolsDivider"), EventArgs.Empty)
             Assert.True(columns(0).Width < wide)

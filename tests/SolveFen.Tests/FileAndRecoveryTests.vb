@@ -70,6 +70,7 @@ Public Class FileAndRecoveryTests
             Assert.Contains("Save changes to shot?", asked(0))
             Assert.Equal(2, Document(studio).Layers.Count)
             Assert.Equal(New Size(48, 32), Document(studio).CanvasSize)
+            Assert.Equal("Saved", Document(studio).Name)
         End Using
         Directory.Delete(folder, True)
     End Sub
