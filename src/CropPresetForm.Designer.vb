@@ -51,10 +51,10 @@ Partial Class CropPresetForm
         root.ColumnCount = 1
         root.RowCount = 4
         root.Padding = New Padding(22)
-        root.RowStyles.Add(New RowStyle(SizeType.Absolute))
-        root.RowStyles.Add(New RowStyle(SizeType.Absolute))
+        root.RowStyles.Add(New RowStyle(SizeType.AutoSize))
+        root.RowStyles.Add(New RowStyle(SizeType.AutoSize))
         root.RowStyles.Add(New RowStyle(SizeType.AutoSize, 100.0!))
-        root.RowStyles.Add(New RowStyle(SizeType.Absolute))
+        root.RowStyles.Add(New RowStyle(SizeType.AutoSize))
 
         Dim title As New Label() With {.Text = "CROP PRESET STUDIO", .AutoSize = True, .Font = New Font("Segoe UI Semibold", 15.0!, FontStyle.Bold), .ForeColor = Color.FromArgb(113, 216, 255), .Margin = New Padding(0, 0, 0, 8)}
         Dim subtitle As New Label() With {.Text = "Create a centered crop selection using a production aspect ratio. The selection remains editable before you commit the crop.", .AutoSize = True, .MaximumSize = New Size(600, 0), .ForeColor = Color.FromArgb(192, 205, 228), .Margin = New Padding(0, 0, 0, 16)}

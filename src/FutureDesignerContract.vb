@@ -753,8 +753,9 @@ Public NotInheritable Class FutureDesignerContract
                     ' This is the width the label may use inside its parent: client width
                     ' minus the parent's Padding and the label's Margin, never negative.
                     ' Example: client width 600, Padding 10 on each side and Margin 3 on each
-                    ' side give 600 - 20 - 6 = 574.
-                    Dim availableWidth = If(textLabel.Parent Is Nothing, 0, Math.Max(0, textLabel.Parent.ClientSize.Width - textLabel.Parent.Padding.Horizontal - textLabel.Margin.Horizontal))
+                    ' side give 600 - 20 - 6 = 574. An AutoSize parent narrower than the label
+                    ' has not been laid out yet, so it gives no width.
+                    Dim availableWidth = If(textLabel.Parent Is Nothing OrElse (textLabel.Parent.AutoSize AndAlso textLabel.Parent.Width < textLabel.PreferredSize.Width), 0, Math.Max(0, textLabel.Parent.ClientSize.Width - textLabel.Parent.Padding.Horizontal - textLabel.Margin.Horizontal))
                     ' Only long text (48 characters or more) or large fonts (11 points or
                     ' more) are capped. A zero available width leaves the label unchanged.
                     If availableWidth > 0 AndAlso (textLabel.Text.Length >= 48 OrElse (textLabel.Font IsNot Nothing AndAlso textLabel.Font.SizeInPoints >= 11.0F)) Then

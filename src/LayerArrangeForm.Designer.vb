@@ -56,10 +56,10 @@ Partial Class LayerArrangeForm
             .BackColor = Color.Transparent
         }
         With root
-            .RowStyles.Add(New RowStyle(SizeType.Absolute))
-            .RowStyles.Add(New RowStyle(SizeType.Absolute))
+            .RowStyles.Add(New RowStyle(SizeType.AutoSize))
+            .RowStyles.Add(New RowStyle(SizeType.AutoSize))
             .RowStyles.Add(New RowStyle(SizeType.Percent, 100.0F))
-            .RowStyles.Add(New RowStyle(SizeType.Absolute))
+            .RowStyles.Add(New RowStyle(SizeType.AutoSize))
             .Controls.Add(New Label() With {
                 .Text = "LAYER ARRANGE STUDIO",
                 .AutoSize = True,

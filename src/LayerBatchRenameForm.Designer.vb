@@ -51,13 +51,13 @@ Partial Class LayerBatchRenameForm
             .Padding = New Padding(24),
             .BackColor = Drawing.Color.FromArgb(10, 14, 25)
         }
-        root.RowStyles.Add(New RowStyle(SizeType.Absolute))
-        root.RowStyles.Add(New RowStyle(SizeType.Absolute))
-        root.RowStyles.Add(New RowStyle(SizeType.Absolute))
-        root.RowStyles.Add(New RowStyle(SizeType.Absolute))
+        root.RowStyles.Add(New RowStyle(SizeType.AutoSize))
+        root.RowStyles.Add(New RowStyle(SizeType.AutoSize))
+        root.RowStyles.Add(New RowStyle(SizeType.AutoSize))
+        root.RowStyles.Add(New RowStyle(SizeType.AutoSize))
         root.RowStyles.Add(New RowStyle(SizeType.Percent, 100))
-        root.RowStyles.Add(New RowStyle(SizeType.Absolute))
-        root.RowStyles.Add(New RowStyle(SizeType.Absolute))
+        root.RowStyles.Add(New RowStyle(SizeType.AutoSize))
+        root.RowStyles.Add(New RowStyle(SizeType.AutoSize))
 
         Dim title As New Label With {
             .Text = "LAYER BATCH RENAME STUDIO",

@@ -31,18 +31,18 @@ Partial Class LayerOrganizerForm
         btnCancel = New FuturisticButton()
         Dim layoutRoot As New System.Windows.Forms.TableLayoutPanel With {.Dock = System.Windows.Forms.DockStyle.Fill, .ColumnCount = 1, .RowCount = 6, .Padding = New System.Windows.Forms.Padding(28), .BackColor = System.Drawing.Color.FromArgb(10, 14, 25)}
         With layoutRoot
-            .RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute))
-            .RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute))
-            .RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute))
-            .RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute))
+            .RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+            .RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+            .RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
+            .RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
             .RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100.0F))
-            .RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute))
+            .RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.AutoSize))
             .Controls.Add(New System.Windows.Forms.Label With {.Text = "LAYER ORGANIZER STUDIO", .AutoSize = True, .Font = New System.Drawing.Font("Segoe UI Semibold", 18.0F, System.Drawing.FontStyle.Bold), .ForeColor = System.Drawing.Color.FromArgb(104, 225, 255), .Margin = New System.Windows.Forms.Padding(0, 0, 0, 5)}, 0, 0)
             .Controls.Add(New System.Windows.Forms.Label With {.Text = "Batch visibility, lock state, and opacity operations with Undo/History safety.", .AutoSize = True, .MaximumSize = New System.Drawing.Size(780, 0), .ForeColor = System.Drawing.Color.FromArgb(187, 204, 230), .Margin = New System.Windows.Forms.Padding(0, 0, 0, 18)}, 0, 1)
             Dim cardPanel As New FuturisticCardPanel With {.Dock = System.Windows.Forms.DockStyle.Top, .AutoSize = True, .Padding = New System.Windows.Forms.Padding(18)}
             Dim layout As New System.Windows.Forms.TableLayoutPanel With {.Dock = System.Windows.Forms.DockStyle.Top, .AutoSize = True, .ColumnCount = 2, .RowCount = 5}
             With layout
-                .ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Absolute))
+                .ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
                 .ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0F))
                 .Controls.Add(New System.Windows.Forms.Label With {.Text = "Action", .AutoSize = True, .Anchor = System.Windows.Forms.AnchorStyles.Left, .Margin = New System.Windows.Forms.Padding(0, 10, 14, 10)}, 0, 0)
                 cboAction.Dock = System.Windows.Forms.DockStyle.Fill

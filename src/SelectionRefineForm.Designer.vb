@@ -41,8 +41,8 @@ Partial Class SelectionRefineForm
         AutoScaleMode = AutoScaleMode.Dpi
         BackColor = Color.FromArgb(10, 14, 25)
         ForeColor = Color.FromArgb(232, 239, 252)
-        ClientSize = New Size(560, 260)
-        MinimumSize = New Size(420, 240)
+        ClientSize = New Size(560, 400)
+        MinimumSize = New Size(560, 440)
         Controls.Add(layout)
         Font = New Font("Segoe UI", 9.75F, FontStyle.Regular, GraphicsUnit.Point)
         FormBorderStyle = FormBorderStyle.Sizable
