@@ -205,10 +205,9 @@ Public Class AboutForm
         End If
 
         Try
-            ' In .NET 8, UseShellExecute defaults to False, and a .md file cannot be started
-            ' without the shell. With it set, the file opens in the associated application. If no
-            ' application is associated, the exception is shown as a message.
-            Process.Start(New ProcessStartInfo(filePath) With {.UseShellExecute = True})
+            ' The file opens in the associated application. If no application is associated, the
+            ' exception is shown as a message.
+            ShellLauncher.Open(filePath)
         Catch ex As Exception
             MessageBox.Show(Me, ex.Message, titleText, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try

@@ -103,8 +103,7 @@ Public Class AssetLibraryForm
     Private Sub OpenFolder_Click(sender As Object, e As EventArgs)
         Try
             _service.EnsureLibrary()
-            ' UseShellExecute must be True on .NET 8 to open a folder in the shell.
-            Process.Start(New ProcessStartInfo(AppPaths.AssetLibraryDirectory) With {.UseShellExecute = True})
+            ShellLauncher.Open(AppPaths.AssetLibraryDirectory)
         Catch ex As Exception
             MessageBox.Show(Me, ex.Message, "Asset Library", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try

@@ -115,8 +115,7 @@ Public NotInheritable Class CreativeGeneratorService
             Select Case (If(styleName, String.Empty)).Trim().ToUpperInvariant()
                 Case "DOUBLE"
                     Using pen As New Pen(solidColor, Math.Max(1.0F, CSng(thickness * 0.55F)))
-                        pen.Alignment = Drawing2D.PenAlignment.Inset
-                        graphics.DrawRectangle(pen, outerRect)
+                        DrawInsetRectangle(graphics, pen, outerRect)
                     End Using
 
                     ' The inner line starts at least 2 px in, and its size never drops below 1 px
@@ -129,8 +128,7 @@ Public NotInheritable Class CreativeGeneratorService
                         Math.Max(1, canvasSize.Height - (innerInset * 2) - 1))
 
                     Using pen As New Pen(solidColor, Math.Max(1.0F, CSng(thickness * 0.22F)))
-                        pen.Alignment = Drawing2D.PenAlignment.Inset
-                        graphics.DrawRectangle(pen, innerRect)
+                        DrawInsetRectangle(graphics, pen, innerRect)
                     End Using
                     Return bitmap
                 Case "NEON"
@@ -141,16 +139,14 @@ Public NotInheritable Class CreativeGeneratorService
                         Dim glowThickness As Single = thickness * CSng(0.55 + i * 0.45)
                         Dim glowAlpha = Math.Max(12, Math.Min(160, alpha \ (i + 1)))
                         Using pen As New Pen(Color.FromArgb(glowAlpha, frameColor), Math.Max(1.0F, glowThickness))
-                            pen.Alignment = Drawing2D.PenAlignment.Inset
-                            graphics.DrawRectangle(pen, outerRect)
+                            DrawInsetRectangle(graphics, pen, outerRect)
                         End Using
                     Next
 
                     ' The core line is 40 alpha units stronger than the chosen opacity, capped at
                     ' 255.
                     Using pen As New Pen(Color.FromArgb(Math.Min(255, alpha + 40), frameColor), Math.Max(1.0F, thickness * 0.28F))
-                        pen.Alignment = Drawing2D.PenAlignment.Inset
-                        graphics.DrawRectangle(pen, outerRect)
+                        DrawInsetRectangle(graphics, pen, outerRect)
                     End Using
                     Return bitmap
                 Case "FILM MATTE"
@@ -167,8 +163,7 @@ Public NotInheritable Class CreativeGeneratorService
                     Return bitmap
                 Case Else
                     Using pen As New Pen(solidColor, CSng(thickness))
-                        pen.Alignment = Drawing2D.PenAlignment.Inset
-                        graphics.DrawRectangle(pen, outerRect)
+                        DrawInsetRectangle(graphics, pen, outerRect)
                     End Using
                     Return bitmap
             End Select
@@ -334,6 +329,16 @@ Public NotInheritable Class CreativeGeneratorService
                 graphics.DrawLine(pen, 0, y, canvasSize.Width, y)
             Next
         End Using
+    End Sub
+
+    ''' <summary>
+    ''' Outlines bounds, a DrawRectangle rectangle that covers Width + 1 by Height + 1 pixels, with
+    ''' the whole pen width inside it. libgdiplus ignores PenAlignment.Inset and centres the pen on
+    ''' the path, so the path runs through the pixel centres (pen width - 1) / 2 in from the edge.
+    ''' </summary>
+    Friend Shared Sub DrawInsetRectangle(graphics As Graphics, pen As Pen, bounds As Rectangle)
+        Dim inset = (pen.Width - 1.0F) / 2.0F
+        graphics.DrawRectangle(pen, bounds.X + inset, bounds.Y + inset, Math.Max(0.0F, bounds.Width + 1 - pen.Width), Math.Max(0.0F, bounds.Height + 1 - pen.Width))
     End Sub
 
 End Class

@@ -392,10 +392,8 @@ Public NotInheritable Class CreativeOverlayService
         For ring = 4 To 1 Step -1
             Dim color As Color = If((ring And 1) = 0, primary, secondary)
             Using pen As New Pen(Color.FromArgb(Math.Max(12, alpha \ (ring + 1)), color), thickness * ring)
-                ' An inset pen keeps each wide stroke inside the rectangle instead of centring it
-                ' on the border.
-                pen.Alignment = PenAlignment.Inset
-                graphics.DrawRectangle(pen, 1, 1, Math.Max(1, canvasSize.Width - 3), Math.Max(1, canvasSize.Height - 3))
+                ' Each wide stroke is kept inside the rectangle instead of centred on the border.
+                CreativeGeneratorService.DrawInsetRectangle(graphics, pen, New Rectangle(1, 1, Math.Max(1, canvasSize.Width - 3), Math.Max(1, canvasSize.Height - 3)))
             End Using
         Next
     End Sub

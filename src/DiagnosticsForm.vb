@@ -30,9 +30,7 @@ Public Class DiagnosticsForm
         Try
             ' Creates the log folder first so opening it cannot fail on a missing directory.
             AppPaths.EnsureCreated()
-            ' .NET 8 defaults UseShellExecute to False, and a folder path can only be opened
-            ' through the shell.
-            Process.Start(New ProcessStartInfo(AppPaths.LogDirectory) With {.UseShellExecute = True})
+            ShellLauncher.Open(AppPaths.LogDirectory)
         Catch ex As Exception
             MessageBox.Show(Me, ex.Message, "Diagnostics", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try

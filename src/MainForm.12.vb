@@ -251,9 +251,7 @@ Partial Public Class MainForm
         End If
 
         Try
-            ' .NET 8 defaults UseShellExecute to False, and only with True does Windows open the
-            ' file in its associated application.
-            Process.Start(New ProcessStartInfo(manualPath) With {.UseShellExecute = True})
+            ShellLauncher.Open(manualPath)
         Catch ex As Exception
             MessageBox.Show(Me, ex.Message, "User Manual", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
@@ -276,7 +274,7 @@ Partial Public Class MainForm
             ' The log folder is created first so that opening it cannot fail for lack of the
             ' folder.
             AppPaths.EnsureCreated()
-            Process.Start(New ProcessStartInfo(AppPaths.LogDirectory) With {.UseShellExecute = True})
+            ShellLauncher.Open(AppPaths.LogDirectory)
         Catch ex As Exception
             MessageBox.Show(Me, ex.Message, "Diagnostics", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try

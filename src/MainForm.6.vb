@@ -433,6 +433,14 @@ Partial Public Class MainForm
         Next
     End Sub
 
+    ''' <summary>
+    ''' Mono's MenuStrip takes a letter pressed without Alt as a menu mnemonic, so a tool key
+    ''' would also drop down a menu. Only Alt+letter reaches the menus.
+    ''' </summary>
+    Protected Overrides Function ProcessMnemonic(charCode As Char) As Boolean
+        Return (ModifierKeys And Keys.Alt) = Keys.Alt AndAlso MyBase.ProcessMnemonic(charCode)
+    End Function
+
     Private Sub MainForm_KeyDown(sender As Object, e As KeyEventArgs)
         ' Ctrl and Alt combinations are left to menu shortcuts. Letters typed into text boxes and
         ' combo boxes must not switch tools.

@@ -565,10 +565,10 @@ Public NotInheritable Class ProjectDocument
                 g.InterpolationMode = interpolation
                 g.PixelOffsetMode = PixelOffsetMode.HighQuality
                 g.SmoothingMode = SmoothingMode.HighQuality
+                ' libgdiplus ignores InterpolationMode in the overload with a source rectangle, so
+                ' the whole bitmap is drawn into the destination rectangle.
                 g.DrawImage(layer.Bitmap,
-                            New Rectangle(0, 0, newSize.Width, newSize.Height),
-                            0, 0, layer.Bitmap.Width, layer.Bitmap.Height,
-                            GraphicsUnit.Pixel)
+                            New Rectangle(0, 0, newSize.Width, newSize.Height))
             End Using
             Dim old = layer.Bitmap
             ' Ownership moves to the layer before the old bitmap is released. Clearing the local

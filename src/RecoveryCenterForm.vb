@@ -90,9 +90,7 @@ Public Class RecoveryCenterForm
     Private Sub btnOpenFolder_Click(sender As Object, e As EventArgs) Handles btnOpenFolder.Click
         Try
             AppPaths.EnsureCreated()
-            ' UseShellExecute must be True on .NET 8 to open a folder in the shell rather than run
-            ' it.
-            Process.Start(New ProcessStartInfo(AppPaths.AutosaveDirectory) With {.UseShellExecute = True})
+            ShellLauncher.Open(AppPaths.AutosaveDirectory)
         Catch ex As Exception
             MessageBox.Show(Me, ex.Message, "Recovery Center", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try

@@ -27,7 +27,7 @@ Partial Class TextInputDialog
         chkBold = New CheckBox With {.Text = "Bold", .AutoSize = True}
         chkItalic = New CheckBox With {.Text = "Italic", .AutoSize = True}
         chkUnderline = New CheckBox With {.Text = "Underline", .AutoSize = True}
-        btnOK = New FuturisticButton With {.Text = "Place Text", .AutoSize = True, .DialogResult = DialogResult.OK, .Role = FuturisticButtonRole.Primary}
+        btnOK = New FuturisticButton With {.Text = "Place Text", .AutoSize = True, .Role = FuturisticButtonRole.Primary}
         btnCancel = New FuturisticButton With {.Text = "Cancel", .AutoSize = True, .DialogResult = DialogResult.Cancel}
         Dim layout As New TableLayoutPanel With {.Dock = DockStyle.Fill, .Padding = New Padding(18), .ColumnCount = 1, .RowCount = 4}
         layout.RowStyles.Add(New RowStyle(SizeType.AutoSize))

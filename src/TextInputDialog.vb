@@ -45,10 +45,11 @@ Partial Public Class TextInputDialog
     Private Sub btnOK_Click(sender As Object, e As EventArgs) Handles btnOK.Click
         If String.IsNullOrWhiteSpace(txtText.Text) Then
             MessageBox.Show(Me, "Enter the text to place before continuing.", Text, MessageBoxButtons.OK, MessageBoxIcon.Information)
-            DialogResult = DialogResult.None
         ElseIf cboFontFamily.SelectedItem Is Nothing OrElse Not New FontFamily(SelectedFontFamily).IsStyleAvailable(SelectedFontStyle) Then
             MessageBox.Show(Me, "The chosen font does not offer this style. Choose another font or style.", Text, MessageBoxButtons.OK, MessageBoxIcon.Information)
-            DialogResult = DialogResult.None
+        Else
+            ' The OK button has no DialogResult of its own, so the dialog closes only with valid text.
+            DialogResult = DialogResult.OK
         End If
     End Sub
 End Class

@@ -42,7 +42,6 @@ Partial Class TextPromptDialog
         }
         btnOK.Text = "OK"
         btnOK.AutoSize = True
-        btnOK.DialogResult = DialogResult.OK
         btnOK.Role = FuturisticButtonRole.Primary
         btnCancel.Text = "Cancel"
         btnCancel.AutoSize = True

@@ -20,9 +20,9 @@ Partial Public Class TextPromptDialog
     Private Sub btnOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnOK.Click
         If String.IsNullOrWhiteSpace(txtValue.Text) Then
             MessageBox.Show(Me, "Enter a value before continuing.", Text, MessageBoxButtons.OK, MessageBoxIcon.Information)
-            ' The OK button's DialogResult would close the form after this handler, so None keeps
-            ' the dialog open.
-            DialogResult = DialogResult.None
+        Else
+            ' The OK button has no DialogResult of its own, so the dialog closes only with a value.
+            DialogResult = DialogResult.OK
         End If
     End Sub
 End Class

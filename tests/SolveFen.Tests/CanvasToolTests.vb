@@ -84,6 +84,39 @@ Public Class KeyAndColourTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' xdotool presses the keys on the X display while a tool button has the focus; Mono reads
+    ''' mnemonics only in a running message loop, so the test runs one as the program does.
+    ''' </summary>
+    <Fact>
+    Public Sub ToolLettersOpenNoMenuWhileAltLetterDoes()
+        Using studio = OpenStudio()
+            Dim canvas = StudioHelpers.Canvas(studio)
+            Dim menus = Field(Of MenuStrip)(studio, "menuMain").Items.OfType(Of ToolStripMenuItem)()
+            studio.Activate()
+            AllControls(studio).OfType(Of Button)().First(Function(b) b.Visible AndAlso b.Text = "Soft").Focus()
+            Dim keys As New Queue(Of String)({"e", "u", "alt+v"})
+            Dim dropped As New List(Of String)()
+            Dim messageLoop As New ApplicationContext()
+            Using timer As New Timer With {.Interval = 400}
+                AddHandler timer.Tick, Sub()
+                                           dropped.AddRange(menus.Where(Function(m) m.DropDown.Visible).Select(Function(m) m.Text))
+                                           If keys.Count = 0 Then
+                                               timer.Stop()
+                                               messageLoop.ExitThread()
+                                           Else
+                                               Diagnostics.Process.Start("xdotool", "key " & keys.Dequeue())
+                                           End If
+                                       End Sub
+                timer.Start()
+                Application.Run(messageLoop)
+            End Using
+            Assert.Equal(EditorTool.Ellipse, canvas.Tool)
+            Assert.Equal({"&View"}, dropped)
+            MenuItem(studio, "View").HideDropDown()
+        End Using
+    End Sub
+
     <Fact>
     Public Sub TheColourPickersSetForegroundAndBackground()
         Using studio = OpenStudio()

@@ -12,7 +12,17 @@ Public Class LayerAndHistoryTests
             Run(studio, "Layer", "New Layer")
             Run(studio, "Layer", "Duplicate Layer")
             Assert.Equal(3, doc.Layers.Count)
-            Run(studio, Answer("txtValue", "Ink"), "Layer", "Rename Layer...")
+            ' A blank name is refused with the window kept open; the name typed next is taken.
+            Dim asked = Run(studio, Sub(dialog)
+                                        If TypeOf dialog IsNot TextPromptDialog Then
+                                            CloseWindow(dialog)
+                                            Return
+                                        End If
+                                        Field(Of TextBox)(dialog, "txtValue").Text = " "
+                                        Ok(dialog)
+                                        Later(Sub() If dialog.Visible Then Answer("txtValue", "Ink")(dialog))
+                                    End Sub, "Layer", "Rename Layer...")
+            Assert.Contains(asked, Function(m) m.Contains("Enter a value"))
             Assert.Equal("Ink", doc.ActiveLayer.Name)
             Field(Of Button)(studio, "btnLayerDown").PerformClick()
             Assert.Equal(1, doc.ActiveLayerIndex)

@@ -21,6 +21,18 @@ Public Class MainFormDocumentTests
     End Sub
 
     <Fact>
+    Public Sub ASolidFrameIsAsThickAsChosenOnEveryEdge()
+        Using studio = OpenStudio()
+            Run(studio, Answer("cboStyle", "Solid", "nudThickness", 10, "nudOpacity", 100), "Creative", "Frame & Border Studio...")
+            Dim frame = Document(studio).ActiveLayer.Bitmap
+            Dim across = Enumerable.Range(0, 48).Select(Function(x) frame.GetPixel(x, 16).A).ToArray()
+            Dim down = Enumerable.Range(0, 32).Select(Function(y) frame.GetPixel(24, y).A).ToArray()
+            Assert.Equal(Enumerable.Repeat(CByte(255), 10).Concat(Enumerable.Repeat(CByte(0), 28)).Concat(Enumerable.Repeat(CByte(255), 10)), across)
+            Assert.Equal(Enumerable.Repeat(CByte(255), 10).Concat(Enumerable.Repeat(CByte(0), 12)).Concat(Enumerable.Repeat(CByte(255), 10)), down)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub CopyMergedThenPasteAddsTheCompositeAsALayer()
         Using studio = OpenStudio()
             PaintSample(studio)
@@ -79,6 +91,23 @@ Public Class MainFormDocumentTests
             Dim info = Run(studio, "Image", "Document Information...")
             Assert.Contains("Launch Poster", info.Single())
             Assert.Contains("48 × 32", info.Single())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NearestNeighborTransformGivesHardPixelBlocks()
+        Using studio = OpenStudio()
+            Dim layer = Document(studio).ActiveLayer
+            Dim background = layer.Bitmap
+            layer.Bitmap = New Bitmap(48, 32)
+            background.Dispose()
+            For index = 0 To 48 * 32 - 1
+                layer.Bitmap.SetPixel(index Mod 48, index \ 48, If((index Mod 48 + index \ 48) Mod 2 = 0, Color.Black, Color.White))
+            Next
+            Run(studio, Answer("chkKeepAspect", False, "nudWidth", 96, "nudHeight", 64, "cboResampling", "Nearest Neighbor"), "Image", "Transform", "Smart Layer Transform...")
+            Dim scaled = Document(studio).ActiveLayer.Bitmap
+            Dim wrong = Enumerable.Range(0, 96 * 64).Count(Function(index) scaled.GetPixel(index Mod 96, index \ 96).ToArgb() <> If(((index Mod 96) \ 2 + (index \ 96) \ 2) Mod 2 = 0, Color.Black, Color.White).ToArgb())
+            Assert.Equal(0, wrong)
         End Using
     End Sub
 

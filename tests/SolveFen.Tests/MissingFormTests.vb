@@ -17,7 +17,7 @@ Public Class MissingFormTests
                                            End If
                                            Field(Of TextBox)(dialog, "txtText").Text = "  "
                                            Ok(dialog)
-                                           Answer("txtText", "H", "numFontSize", 20)(dialog)
+                                           Later(Sub() If dialog.Visible Then Answer("txtText", "H", "numFontSize", 20)(dialog))
                                        End Sub,
                                        Sub() CallPrivate(canvas, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, CInt(client.X), CInt(client.Y), 0)))
             Assert.Contains(messages, Function(m) m.Contains("Enter the text"))

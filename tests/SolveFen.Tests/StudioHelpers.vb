@@ -16,6 +16,19 @@ Friend Module StudioHelpers
         Return studio
     End Function
 
+    ''' <summary>
+    ''' Runs action once, after the windows have handled what is pending, as a user's next step
+    ''' comes.
+    ''' </summary>
+    Friend Sub Later(action As Action)
+        Dim timer As New Timer With {.Interval = 300}
+        AddHandler timer.Tick, Sub()
+                                   timer.Dispose()
+                                   action()
+                               End Sub
+        timer.Start()
+    End Sub
+
     Friend Function Document(studio As MainForm) As ProjectDocument
         Return Field(Of ProjectDocument)(studio, "_document")
     End Function
@@ -73,8 +86,13 @@ Friend Module StudioHelpers
                End Sub
     End Function
 
+    ''' <summary>
+    ''' Presses the button that answers OK: the one with that DialogResult, else the dialog's btnOK,
+    ''' which sets the result itself once the entry is valid.
+    ''' </summary>
     Friend Sub Ok(dialog As Form)
-        AllControls(dialog).OfType(Of Button)().First(Function(b) b.DialogResult = DialogResult.OK).PerformClick()
+        Dim okButton = If(AllControls(dialog).OfType(Of Button)().FirstOrDefault(Function(b) b.DialogResult = DialogResult.OK), Field(Of Button)(dialog, "btnOK"))
+        okButton.PerformClick()
     End Sub
 
     ''' <summary>
