@@ -74,7 +74,7 @@ Public NotInheritable Class BlendService
                             Dim destinationChannel = CInt(destinationBytes(di + channel))
                             ' This is a premultiplied sum. Dividing by outputAlpha below turns it
                             ' back into a straight colour.
-                            Dim blended = CDbl(BlendChannel(sourceChannel, destinationChannel, layer.BlendMode)) * sourceAlpha + CDbl(destinationChannel) * destinationAlpha * (1.0R - sourceAlpha)
+                            Dim blended = (CDbl(sourceChannel) * (1.0R - destinationAlpha) + CDbl(BlendChannel(sourceChannel, destinationChannel, layer.BlendMode)) * destinationAlpha) * sourceAlpha + CDbl(destinationChannel) * destinationAlpha * (1.0R - sourceAlpha)
                             destinationBytes(di + channel) = CByte(Math.Clamp(CInt(blended / outputAlpha), 0, 255))
                         Next
 
@@ -122,7 +122,7 @@ Public NotInheritable Class BlendService
             ' SourceCopy keeps the source alpha as it is instead of blending it onto the
             ' transparent result.
             g.CompositingMode = Drawing2D.CompositingMode.SourceCopy
-            g.DrawImageUnscaled(source, 0, 0)
+            g.DrawImage(source, New Rectangle(0, 0, source.Width, source.Height), 0, 0, source.Width, source.Height, GraphicsUnit.Pixel)
         End Using
         Return result
     End Function
