@@ -115,6 +115,9 @@ Partial Public Class ColorHarmonyForm
         ' Layout resumes in Finally so the panel is not left suspended if building a card throws.
         swatchFlow.SuspendLayout()
         Try
+            For index = swatchFlow.Controls.Count - 1 To 0 Step -1
+                swatchFlow.Controls(index).Dispose()
+            Next
             swatchFlow.Controls.Clear()
             For Each tone In _colors
                 Dim card As New FuturisticCardPanel() With {
