@@ -110,7 +110,7 @@ Public Class CommercialFormBase
 
             ' Each default replaces only the system value, so colours and fonts set by a derived
             ' form stay.
-            If Font Is Nothing OrElse Font.Name.Length = 0 Then
+            If Font Is Nothing OrElse Font.Equals(Control.DefaultFont) Then
                 Font = New Font("Segoe UI", 9.75!, FontStyle.Regular, GraphicsUnit.Point)
             End If
 
