@@ -84,9 +84,9 @@ Public NotInheritable Class CommercialPreflightService
 
             Dim layerBounds As Rectangle = New Rectangle(layer.OffsetX, layer.OffsetY, layer.Bitmap.Width, layer.Bitmap.Height)
             Dim canvasBounds As Rectangle = New Rectangle(Point.Empty, document.CanvasSize)
-            ' Intersect returns an empty rectangle when there is no overlap, so a layer only
+            ' IntersectsWith is false when there is no overlap, so a layer only
             ' partly on the canvas is not counted.
-            If Rectangle.Intersect(layerBounds, canvasBounds).IsEmpty Then
+            If Not layerBounds.IntersectsWith(canvasBounds) Then
                 offCanvasLayerCount += 1
             End If
 
