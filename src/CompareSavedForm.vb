@@ -5,6 +5,8 @@ Public Partial Class CompareSavedForm
     Private _referenceImage As Bitmap
     Private _differenceImage As Bitmap
     Private _showDifference As Boolean
+    Private _leftLabel As String
+    Private _rightLabel As String
 
     Public Sub New(currentImage As Bitmap, referenceImage As Bitmap, referenceLabel As String)
         If currentImage Is Nothing Then Throw New ArgumentNullException(NameOf(currentImage))
@@ -15,8 +17,10 @@ Public Partial Class CompareSavedForm
         _referenceImage = New Bitmap(referenceImage)
         InitializeComponent()
         FuturisticThemeService.ApplyStudioForm(Me)
-        lblLeft.Text = "CURRENT DOCUMENT"
-        lblRight.Text = If(String.IsNullOrWhiteSpace(referenceLabel), "SAVED REFERENCE", referenceLabel.ToUpperInvariant())
+        _leftLabel = "CURRENT DOCUMENT"
+        _rightLabel = If(String.IsNullOrWhiteSpace(referenceLabel), "SAVED REFERENCE", referenceLabel.ToUpperInvariant())
+        lblLeft.Text = _leftLabel
+        lblRight.Text = _rightLabel
         picCurrent.Image = _currentImage
         picReference.Image = _referenceImage
         AddHandler btnDifference.Click, AddressOf Difference_Click
@@ -43,7 +47,7 @@ Public Partial Class CompareSavedForm
             btnDifference.Text = "Show Saved"
         Else
             picReference.Image = _referenceImage
-            lblRight.Text = "SAVED REFERENCE"
+            lblRight.Text = _rightLabel
             btnDifference.Text = "Show Difference"
         End If
     End Sub
@@ -60,8 +64,11 @@ Public Partial Class CompareSavedForm
         _showDifference = False
         picCurrent.Image = _currentImage
         picReference.Image = _referenceImage
-        lblLeft.Text = "REFERENCE"
-        lblRight.Text = "CURRENT / SAVED"
+        Dim tempLabel = _leftLabel
+        _leftLabel = _rightLabel
+        _rightLabel = tempLabel
+        lblLeft.Text = _leftLabel
+        lblRight.Text = _rightLabel
         btnDifference.Text = "Show Difference"
     End Sub
 

@@ -33,8 +33,16 @@ Public Class FileAndRecoveryTests
             Assert.Equal(path, Document(studio).FilePath)
             Assert.Equal(New Size(20, 10), Document(studio).CanvasSize)
             Run(studio, "Layer", "New Layer")
-            Dim compared = Run(studio, "File", "Compare with Saved Version...")
+            Dim captions As String() = Nothing
+            Dim compared = Run(studio, Sub(dialog)
+                                           Field(Of Button)(dialog, "btnSwap").PerformClick()
+                                           Field(Of Button)(dialog, "btnDifference").PerformClick()
+                                           Field(Of Button)(dialog, "btnDifference").PerformClick()
+                                           captions = {Field(Of Label)(dialog, "lblLeft").Text, Field(Of Label)(dialog, "lblRight").Text}
+                                           CloseWindow(dialog)
+                                       End Sub, "File", "Compare with Saved Version...")
             Assert.Single(compared)
+            Assert.Equal({"SAVED PROJECT", "CURRENT DOCUMENT"}, captions)
             Run(studio, "File", "Save")
             Using reloaded = New ProjectFileService().Load(path)
                 Assert.Equal(2, reloaded.Layers.Count)
