@@ -147,7 +147,7 @@ Public NotInheritable Class CreativeTransformService
         ' Always a fresh 32bpp ARGB copy, so the 4-bytes-per-pixel layout holds and callers can
         ' dispose it without touching the source.
         Dim converted As New Bitmap(source.Width, source.Height, PixelFormat.Format32bppArgb)
-        Using g = Graphics.FromImage(converted) : g.DrawImageUnscaled(source, 0, 0) : End Using
+        Using g = Graphics.FromImage(converted) : g.DrawImage(source, New Rectangle(0, 0, source.Width, source.Height)) : End Using
         Return converted
     End Function
 End Class
