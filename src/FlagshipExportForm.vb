@@ -1,5 +1,7 @@
 Partial Public Class FlagshipExportForm
 
+    Private _documentSize As Size
+
     Private Shared Sub AddRow(grid As TableLayoutPanel, row As Integer, caption As String, editor As Control)
         grid.Controls.Add(New Label() With {
             .Text = caption,
@@ -15,14 +17,15 @@ Partial Public Class FlagshipExportForm
 
     Public Sub New(currentSize As Size)
         MyBase.New()
+        _documentSize = currentSize
         InitializeComponent()
         FuturisticThemeService.ApplyStudioForm(Me)
         ' NumericUpDown.Value throws outside Minimum..Maximum, so a document size is clamped
         ' first, e.g. 20000 × 8 becomes 16384 × 16.
         nudWidth.Value = Math.Clamp(currentSize.Width, CInt(nudWidth.Minimum), CInt(nudWidth.Maximum))
         nudHeight.Value = Math.Clamp(currentSize.Height, CInt(nudHeight.Minimum), CInt(nudHeight.Maximum))
-        ' This raises SelectedIndexChanged, but "Current Document" matches no case, so the
-        ' document size set above stays.
+        ' This raises SelectedIndexChanged, and "Current Document" applies the same clamped
+        ' document size set above.
         cboPreset.SelectedIndex = 0
         ' Raises the format handler, which disables JPEG quality while PNG is selected.
         cboFormat.SelectedIndex = 0
@@ -56,6 +59,7 @@ Partial Public Class FlagshipExportForm
         ' Cases match the exact item text from the designer list; a renamed item falls through and
         ' leaves the size unchanged.
         Select Case If(cboPreset.SelectedItem Is Nothing, "Current Document", cboPreset.SelectedItem.ToString())
+            Case "Current Document" : SetSize(_documentSize.Width, _documentSize.Height)
             Case "HD 1920 × 1080" : SetSize(1920, 1080)
             Case "4K UHD 3840 × 2160" : SetSize(3840, 2160)
             Case "Social Square 1080 × 1080" : SetSize(1080, 1080)

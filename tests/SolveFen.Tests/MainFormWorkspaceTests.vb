@@ -25,6 +25,12 @@ Public Class MainFormWorkspaceTests
             Assert.Equal(New Size(80, 80), exported.Size)
         End Using
         File.Delete(path)
+        Using dialog As New FlagshipExportForm(New Size(40, 20))
+            Dim preset = Field(Of ComboBox)(dialog, "cboPreset")
+            preset.SelectedItem = "HD 1920 × 1080"
+            preset.SelectedItem = "Current Document"
+            Assert.Equal(New Size(40, 20), dialog.ExportSize)
+        End Using
     End Sub
 
     <Fact>
