@@ -290,7 +290,7 @@ Public Class FuturisticButton
             ' The text box is recomputed from the control width with a 10px right margin, and once
             ' an icon is present the label is left-aligned after it.
             contentRect.Width = Math.Max(1, ClientSize.Width - contentRect.X - 10)
-            flags = (flags And Not TextFormatFlags.HorizontalCenter) Or TextFormatFlags.Left
+            flags = (flags And Not (TextFormatFlags.HorizontalCenter Or TextFormatFlags.Right)) Or TextFormatFlags.Left
         End If
 
         ' A blank or whitespace-only shortcut takes no space.
@@ -301,7 +301,7 @@ Public Class FuturisticButton
             ' Label width shrinks by the hint width plus a 10px gap, floored at 1, and the label
             ' is left-aligned so it cannot run under the hint.
             contentRect.Width = Math.Max(1, contentRect.Width - shortcutSize.Width - 10)
-            flags = (flags And Not TextFormatFlags.HorizontalCenter) Or TextFormatFlags.Left
+            flags = (flags And Not (TextFormatFlags.HorizontalCenter Or TextFormatFlags.Right)) Or TextFormatFlags.Left
         End If
 
         TextRenderer.DrawText(graphics, Text, Font, contentRect, contentColor, flags)
