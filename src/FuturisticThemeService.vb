@@ -188,7 +188,7 @@ Public NotInheritable Class FuturisticThemeService
             ElseIf TypeOf control Is TabPage Then
                 control.BackColor = Color.FromArgb(11, 16, 28)
                 control.ForeColor = Color.FromArgb(230, 239, 255)
-            ElseIf TypeOf control Is Panel AndAlso Not TypeOf control Is FuturisticCardPanel Then
+            ElseIf TypeOf control Is Panel AndAlso Not TypeOf control Is FuturisticCardPanel AndAlso Not TypeOf control Is FlowLayoutPanel AndAlso Not TypeOf control Is TableLayoutPanel Then
                 If control.BackColor = SystemColors.Control Then
                     control.BackColor = Color.FromArgb(12, 17, 29)
                 End If
