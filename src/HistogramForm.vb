@@ -29,6 +29,7 @@ Public Class HistogramForm
             }
             Dim tip As New ToolTip() With {.ShowAlways = True}
             tip.SetToolTip(swatch, ColorToHex(paletteColor))
+            AddHandler swatch.Disposed, Sub(s, ev) tip.Dispose()
             flowPalette.Controls.Add(swatch)
         Next
 
