@@ -47,7 +47,7 @@ Public NotInheritable Class LayerEffectService
                 End Using
             End If
 
-            g.DrawImageUnscaled(source, 0, 0)
+            g.DrawImage(source, New Rectangle(0, 0, source.Width, source.Height))
         End Using
         Return result
     End Function
@@ -178,7 +178,7 @@ Public NotInheritable Class LayerEffectService
             ' SourceCopy writes source pixels as they are, alpha included, instead of blending
             ' them over the empty target.
             g.CompositingMode = CompositingMode.SourceCopy
-            g.DrawImageUnscaled(source, 0, 0)
+            g.DrawImage(source, New Rectangle(0, 0, source.Width, source.Height))
         End Using
         Return output
     End Function
