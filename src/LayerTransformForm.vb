@@ -45,6 +45,12 @@ Public Class LayerTransformForm
 
     Public ReadOnly Property LayerSize As Size
         Get
+            ' Editors still holding the loaded values stand for the layer's own size, which may exceed
+            ' their Maximum.
+            If nudWidth.Value = Math.Clamp(CDec(_originalWidth), nudWidth.Minimum, nudWidth.Maximum) AndAlso
+               nudHeight.Value = Math.Clamp(CDec(_originalHeight), nudHeight.Minimum, nudHeight.Maximum) Then
+                Return New Size(_originalWidth, _originalHeight)
+            End If
             Return New Size(Convert.ToInt32(nudWidth.Value), Convert.ToInt32(nudHeight.Value))
         End Get
     End Property
