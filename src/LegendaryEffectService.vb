@@ -314,7 +314,7 @@ Public NotInheritable Class LegendaryEffectService
     Private Shared Function Copy32(source As Bitmap) As Bitmap
         Dim result As New Bitmap(source.Width, source.Height, PixelFormat.Format32bppArgb)
         Using g As Graphics = Graphics.FromImage(result)
-            g.DrawImageUnscaled(source, 0, 0)
+            g.DrawImage(source, New Rectangle(0, 0, result.Width, result.Height))
         End Using
         Return result
     End Function
