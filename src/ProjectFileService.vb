@@ -59,7 +59,10 @@ Public NotInheritable Class ProjectFileService
 
                         Dim entry As ZipArchiveEntry = archive.CreateEntry(asset, CompressionLevel.Optimal)
                         Using entryStream As Stream = entry.Open()
-                            layer.Bitmap.Save(entryStream, System.Drawing.Imaging.ImageFormat.Png)
+                            Using pngBuffer As New MemoryStream()
+                                layer.Bitmap.Save(pngBuffer, System.Drawing.Imaging.ImageFormat.Png)
+                                pngBuffer.WriteTo(entryStream)
+                            End Using
                         End Using
                     Next
 
