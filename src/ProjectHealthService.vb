@@ -46,7 +46,7 @@ Public NotInheritable Class ProjectHealthService
             If layer.Bitmap.Width > document.CanvasSize.Width * 2 OrElse layer.Bitmap.Height > document.CanvasSize.Height * 2 Then oversizedLayers += 1
             ' Counts layers whose placed rectangle does not overlap the canvas at all. One
             ' starting exactly at the right or bottom edge counts as off-canvas.
-            If Rectangle.Intersect(New Rectangle(layer.OffsetX, layer.OffsetY, layer.Bitmap.Width, layer.Bitmap.Height), New Rectangle(Point.Empty, document.CanvasSize)).IsEmpty Then offCanvasLayers += 1
+            If Not New Rectangle(layer.OffsetX, layer.OffsetY, layer.Bitmap.Width, layer.Bitmap.Height).IntersectsWith(New Rectangle(Point.Empty, document.CanvasSize)) Then offCanvasLayers += 1
             ' Names are compared case-insensitively. Each repeat after the first costs 3, so three
             ' layers named "Layer" cost 6.
             If Not duplicateNames.Add(layer.Name) Then

@@ -56,8 +56,14 @@ Public Class MissingFormTests
         Using studio = OpenStudio()
             Dim history = Field(Of HistoryManager)(studio, "_history")
             Dim undoLabel = history.UndoLabel
-            Dim shown = Run(studio, "Apex", "Project Health...")
+            Document(studio).ActiveLayer.OffsetX = 48
+            Dim findings As String() = Nothing
+            Dim shown = Run(studio, Sub(dialog)
+                                        findings = Field(Of ListBox)(dialog, "lstFindings").Items.Cast(Of String)().ToArray()
+                                        CloseWindow(dialog)
+                                    End Sub, "Apex", "Project Health...")
             Assert.Contains("Health score: ", shown.Single())
+            Assert.Contains("1 layer(s) are completely outside the canvas.", findings)
             Assert.Equal(undoLabel, history.UndoLabel)
         End Using
     End Sub
