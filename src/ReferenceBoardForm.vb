@@ -24,8 +24,9 @@ Public Class ReferenceBoardForm
 
     Private Sub btnRemove_Click(sender As Object, e As EventArgs) Handles btnRemove.Click
         If lstReferences.SelectedIndex < 0 Then Return
-        lstReferences.Items.RemoveAt(lstReferences.SelectedIndex)
-        If lstReferences.Items.Count > 0 Then lstReferences.SelectedIndex = Math.Min(lstReferences.Items.Count - 1, 0)
+        Dim removedIndex = lstReferences.SelectedIndex
+        lstReferences.Items.RemoveAt(removedIndex)
+        If lstReferences.Items.Count > 0 Then lstReferences.SelectedIndex = Math.Min(lstReferences.Items.Count - 1, removedIndex)
     End Sub
 
     Private Sub btnClear_Click(sender As Object, e As EventArgs) Handles btnClear.Click
