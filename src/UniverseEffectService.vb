@@ -269,7 +269,7 @@ Public NotInheritable Class UniverseEffectService
     ''' </summary>
     Private Shared Function Copy32(source As Bitmap) As Bitmap
         Dim result = New Bitmap(source.Width, source.Height, PixelFormat.Format32bppArgb)
-        Using g = Graphics.FromImage(result) : g.CompositingMode = CompositingMode.SourceCopy : g.DrawImageUnscaled(source, 0, 0) : End Using : Return result
+        Using g = Graphics.FromImage(result) : g.CompositingMode = CompositingMode.SourceCopy : g.DrawImage(source, New Rectangle(0, 0, result.Width, result.Height), 0, 0, source.Width, source.Height, GraphicsUnit.Pixel) : End Using : Return result
     End Function
     Private Shared Function Transform(source As Bitmap, operation As Action(Of Byte(), Integer, Integer, Integer, Integer, Integer)) As Bitmap
         Dim bitmap = Copy32(source)
