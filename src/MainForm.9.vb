@@ -220,7 +220,7 @@ Partial Public Class MainForm
         ' selection outside that area cannot be painted and is cut away.
         Dim layerBounds = New Rectangle(layer.OffsetX, layer.OffsetY, layer.Bitmap.Width, layer.Bitmap.Height)
         Dim visibleSelection = Rectangle.Intersect(selection, layerBounds)
-        If visibleSelection.IsEmpty Then
+        If visibleSelection.Width < 1 OrElse visibleSelection.Height < 1 Then
             MessageBox.Show(Me, "The selection does not intersect the active layer.", "Selection", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Return False
         End If

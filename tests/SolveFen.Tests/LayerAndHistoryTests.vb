@@ -142,6 +142,10 @@ Public Class LayerAndHistoryTests
                             End If
                         End Sub, "Select", "Named Selection Presets...")
             Assert.Equal(New Rectangle(4, 4, 3, 5), doc.NamedSelections.Single().Bounds)
+            doc.ActiveLayer.OffsetX = 10
+            canvas.SetSelection(New Rectangle(0, 0, 10, 10))
+            Dim missed = Run(studio, "Select", "Fill Selection with Primary Color")
+            Assert.Contains("does not intersect", missed.Single())
         End Using
     End Sub
 
