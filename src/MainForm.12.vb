@@ -300,8 +300,8 @@ Partial Public Class MainForm
         Try
             ' Stored pane widths are limited to fixed ranges. For example, a saved width of 90 is
             ' written as 160, and 1500 as 1100 for the inspector.
-            _settings.ToolRailWidth = Math.Clamp(CInt(_savedToolsWidth), 160, 560)
-            _settings.InspectorWidth = Math.Clamp(CInt(_savedInspectorWidth), 300, 1100)
+            _settings.ToolRailWidth = Math.Clamp(CInt(_savedToolsWidth), MinToolsPanelLogical, MaxToolsPanelLogical)
+            _settings.InspectorWidth = Math.Clamp(CInt(_savedInspectorWidth), MinInspectorPanelLogical, MaxInspectorPanelLogical)
             ' CInt rounds half to even, so a brush size of 12.5 is stored as 12 and 13.5 as 14.
             _settings.BrushSize = CInt(canvas.BrushSize)
             _settings.BrushOpacity = canvas.BrushOpacity

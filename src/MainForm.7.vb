@@ -375,8 +375,8 @@ Partial Public Class MainForm
 
     Private Sub PersistWorkspacePanelSettings(Optional statusMessage As String = Nothing)
         ' Stored as integers with the same bounds as the panel constants; fractions are truncated.
-        _settings.ToolRailWidth = Math.Clamp(CInt(_savedToolsWidth), 160, 560)
-        _settings.InspectorWidth = Math.Clamp(CInt(_savedInspectorWidth), 300, 1100)
+        _settings.ToolRailWidth = Math.Clamp(CInt(_savedToolsWidth), MinToolsPanelLogical, MaxToolsPanelLogical)
+        _settings.InspectorWidth = Math.Clamp(CInt(_savedInspectorWidth), MinInspectorPanelLogical, MaxInspectorPanelLogical)
         CaptureWorkspacePanelSnapshot()
         ' A failed save is only logged, so the layout is still applied and the status still shown.
         Try
