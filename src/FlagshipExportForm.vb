@@ -1,6 +1,6 @@
 Partial Public Class FlagshipExportForm
 
-    Private _documentSize As Size
+    Private ReadOnly _documentSize As Size
 
     Private Shared Sub AddRow(grid As TableLayoutPanel, row As Integer, caption As String, editor As Control)
         grid.Controls.Add(New Label() With {
@@ -20,12 +20,9 @@ Partial Public Class FlagshipExportForm
         _documentSize = currentSize
         InitializeComponent()
         FuturisticThemeService.ApplyStudioForm(Me)
-        ' NumericUpDown.Value throws outside Minimum..Maximum, so a document size is clamped
-        ' first, e.g. 20000 × 8 becomes 16384 × 16.
-        nudWidth.Value = Math.Clamp(currentSize.Width, CInt(nudWidth.Minimum), CInt(nudWidth.Maximum))
-        nudHeight.Value = Math.Clamp(currentSize.Height, CInt(nudHeight.Minimum), CInt(nudHeight.Maximum))
-        ' This raises SelectedIndexChanged, and "Current Document" applies the same clamped
-        ' document size set above.
+        ' This raises SelectedIndexChanged, and "Current Document" sets the document size through
+        ' SetSize. NumericUpDown.Value throws outside Minimum..Maximum, so SetSize clamps it first,
+        ' e.g. 20000 × 8 becomes 16384 × 16.
         cboPreset.SelectedIndex = 0
         ' Raises the format handler, which disables JPEG quality while PNG is selected.
         cboFormat.SelectedIndex = 0
